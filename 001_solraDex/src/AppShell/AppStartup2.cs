@@ -1,0 +1,624 @@
+using System;
+using System.Data;
+using System.Drawing;
+using System.Diagnostics;
+using System.Runtime.CompilerServices;
+using System.Windows.Forms;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+
+namespace AppShell
+{
+    [StandardModule]
+    internal sealed partial class AppStartup2
+    {
+        /// <summary>
+        /// Integer values used for the enabled and disabled states.
+        /// </summary>
+        public const int EnabledFlag = 1;
+        public const int DisabledFlag = 0;
+        public const string ProductName = "solraDex";
+        /// <summary>
+        /// Filled in by LoadLicenseStatus, and stays null until that method runs.
+        /// </summary>
+        public static License LicenseInfo;
+        public const string ProductDmsName = "solraDex_DMS";
+        public static object SessionState;
+        public static System.Windows.Forms.Form MainForm;
+        public static string UserName;
+        public static string ServerName;
+        public static string DatabaseName;
+        public static Color HighlightColor;
+        private static string _licenseKey;
+        private static string _licenseOwner;
+        private static string _licenseProduct;
+        private static string _licenseExpiry;
+        private static bool _trialMode;
+        private static bool _isRegistered;
+        private static string _serialNumber;
+        private static string _currency;
+        private static string _supportContact;
+        public static string ProductKey;
+        public static string LicenseServer;
+        public static string GetLicenseKey()
+        {
+            return _licenseKey;
+        }
+        public static void SetLicenseKey(string c)
+        {
+            _licenseKey = c;
+        }
+        public static string GetLicenseOwner()
+        {
+            return _licenseOwner;
+        }
+        public static void SetLicenseOwner(string c)
+        {
+            _licenseOwner = c;
+        }
+        public static string GetLicenseProduct()
+        {
+            return _licenseProduct;
+        }
+        public static void SetLicenseProduct(string c)
+        {
+            _licenseProduct = c;
+        }
+        public static string GetLicenseExpiry()
+        {
+            return _licenseExpiry;
+        }
+        public static void SetLicenseExpiry(string c)
+        {
+            _licenseExpiry = c;
+        }
+        public static bool GetIsRegistered()
+        {
+            return _isRegistered;
+        }
+        public static void SetIsRegistered(bool c)
+        {
+            _isRegistered = c;
+        }
+        public static string GetSerialNumber()
+        {
+            return _serialNumber;
+        }
+        public static void SetSerialNumber(string c)
+        {
+            _serialNumber = c;
+        }
+        public static string Currency
+        {
+            get
+            {
+                return _currency;
+            }
+            set
+            {
+                _currency = value;
+            }
+        }
+        public static bool GetTrialMode()
+        {
+            return _trialMode;
+        }
+        public static void SetTrialMode(bool c)
+        {
+            _trialMode = c;
+        }
+        public static string GetSupportContact()
+        {
+            return _supportContact;
+        }
+        public static void SetSupportContact(string c)
+        {
+            _supportContact = c;
+        }
+        public static void ShowWelcomeSplash()
+        {
+            ApplicationRoot.WindowRegistry.WindowSet.frmWelcomeSplash.Show();
+        }
+        /// <summary>
+        /// Returns true when the text contains any of four keywords. The match is binary, so it is
+        /// case-sensitive and "masa" does not match "Masa". InStr returns zero for a null or empty
+        /// string, so these inputs give false.
+        /// </summary>
+        public static bool ContainsBlockedText(string c)
+        {
+            if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+            {
+                return true;
+            }
+            if (Strings.InStr(c, "Dolap", CompareMethod.Binary) > 0)
+            {
+                return true;
+            }
+            if (Strings.InStr(c, "Karye", CompareMethod.Binary) > 0)
+            {
+                return true;
+            }
+            if (Strings.InStr(c, "Çekmece", CompareMethod.Binary) > 0)
+            {
+                return true;
+            }
+            return false;
+        }
+        /// <summary>
+        /// Calls Substring on the string through late binding, so the overload is picked at run
+        /// time. A string argument that cannot be converted to an index makes the call throw.
+        /// </summary>
+        public static string ReadObjectText(string c)
+        {
+            return Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(c, null, "Substring", new object[2]
+            {
+        "Masa",
+        StringTable.StringTable.e6FBeOXFMA(780)
+            }, null, null, null)));
+        }
+        public static void DoNothing()
+        {
+        }
+        /// <summary>
+        /// Clears MainForm first. Both startup modes then choose the same main form, and any other
+        /// mode leaves MainForm null. An error while building the form is shown in a message box
+        /// and not rethrown.
+        /// </summary>
+        public static void ShowMainFormFor(StartupMode c)
+        {
+            try
+            {
+                MainForm = null;
+                switch (c)
+                {
+                    case StartupMode.Standard:
+                        MainForm = ApplicationRoot.WindowRegistry.WindowSet.frmMain;
+                        break;
+                    case StartupMode.Alternate:
+                        MainForm = ApplicationRoot.WindowRegistry.WindowSet.frmMain;
+                        break;
+                }
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+            }
+        }
+        /// <summary>
+        /// Checks the text against a chain of furniture keywords and returns true at the first
+        /// match. The search is case-sensitive. "Masa" is tested twice, and both "Cekmece" and
+        /// "Çekmece" are checked so the word is found with or without the cedilla.
+        /// </summary>
+        public static bool HasEnabledKeyword(string c, bool e)
+        {
+            bool x = false;
+            bool result;
+            try
+            {
+                if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+                {
+                    x = true;
+                    result = x;
+                }
+                else
+                {
+                    if (Strings.InStr(c, "Dolap", CompareMethod.Binary) > 0)
+                    {
+                        x = true;
+                        result = x;
+                    }
+                    else
+                    {
+                        if (Strings.InStr(c, "Karye", CompareMethod.Binary) > 0)
+                        {
+                            x = true;
+                            result = x;
+                        }
+                        else
+                        {
+                            if (Strings.InStr(c, "Yatak", CompareMethod.Binary) > 0)
+                            {
+                                x = true;
+                                result = x;
+                            }
+                            else
+                            {
+                                if (Strings.InStr(c, "Koltuk", CompareMethod.Binary) > 0)
+                                {
+                                    x = true;
+                                    result = x;
+                                }
+                                else
+                                {
+                                    if (Strings.InStr(c, "Sehpa", CompareMethod.Binary) > 0)
+                                    {
+                                        x = true;
+                                        result = x;
+                                    }
+                                    else
+                                    {
+                                        if (Strings.InStr(c, "Raf", CompareMethod.Binary) > 0)
+                                        {
+                                            x = true;
+                                            result = x;
+                                        }
+                                        else
+                                        {
+                                            if (Strings.InStr(c, "Ayna", CompareMethod.Binary) > 0)
+                                            {
+                                                x = true;
+                                                result = x;
+                                            }
+                                            else
+                                            {
+                                                if (Strings.InStr(c, "Mermer", CompareMethod.Binary) > 0)
+                                                {
+                                                    x = true;
+                                                    result = x;
+                                                }
+                                                else
+                                                {
+                                                    if (Strings.InStr(c, "Cekmece", CompareMethod.Binary) > 0)
+                                                    {
+                                                        x = true;
+                                                        result = x;
+                                                    }
+                                                    else
+                                                    {
+                                                        if (Strings.InStr(c, "TV", CompareMethod.Binary) > 0)
+                                                        {
+                                                            x = true;
+                                                            result = x;
+                                                        }
+                                                        else
+                                                        {
+                                                            if (Strings.InStr(c, "Komod", CompareMethod.Binary) > 0)
+                                                            {
+                                                                x = true;
+                                                                result = x;
+                                                            }
+                                                            else
+                                                            {
+                                                                if (Strings.InStr(c, "Yemek", CompareMethod.Binary) > 0)
+                                                                {
+                                                                    x = true;
+                                                                    result = x;
+                                                                }
+                                                                else
+                                                                {
+                                                                    if (Strings.InStr(c, "Çekmece", CompareMethod.Binary) > 0)
+                                                                    {
+                                                                        x = true;
+                                                                        result = x;
+                                                                    }
+                                                                    else
+                                                                    {
+                                                                        if (Strings.InStr(c, "Bekleme", CompareMethod.Binary) > 0)
+                                                                        {
+                                                                            x = true;
+                                                                            result = x;
+                                                                        }
+                                                                        else
+                                                                        {
+                                                                            if (Strings.InStr(c, "Döner", CompareMethod.Binary) > 0)
+                                                                            {
+                                                                                x = true;
+                                                                                result = x;
+                                                                            }
+                                                                            else
+                                                                            {
+                                                                                if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+                                                                                {
+                                                                                    x = true;
+                                                                                    result = x;
+                                                                                }
+                                                                                else
+                                                                                {
+                                                                                    if (Strings.InStr(c, "Çalı", CompareMethod.Binary) > 0)
+                                                                                    {
+                                                                                        x = true;
+                                                                                        result = x;
+                                                                                    }
+                                                                                    else
+                                                                                    {
+                                                                                        if (Strings.InStr(c, "Gard", CompareMethod.Binary) > 0)
+                                                                                        {
+                                                                                            x = true;
+                                                                                            result = x;
+                                                                                        }
+                                                                                        else
+                                                                                        {
+                                                                                            if (Strings.InStr(c, "Kapı", CompareMethod.Binary) > 0)
+                                                                                            {
+                                                                                                x = true;
+                                                                                                result = x;
+                                                                                            }
+                                                                                            else
+                                                                                            {
+                                                                                                if (Strings.InStr(c, "Gömme", CompareMethod.Binary) > 0)
+                                                                                                {
+                                                                                                    x = true;
+                                                                                                    result = x;
+                                                                                                }
+                                                                                                else
+                                                                                                {
+                                                                                                    if (Strings.InStr(c, "Giriş", CompareMethod.Binary) > 0)
+                                                                                                    {
+                                                                                                        x = true;
+                                                                                                        result = x;
+                                                                                                    }
+                                                                                                    else
+                                                                                                    {
+                                                                                                        if (Strings.InStr(c, "Karyola", CompareMethod.Binary) > 0)
+                                                                                                        {
+                                                                                                            x = true;
+                                                                                                            result = x;
+                                                                                                        }
+                                                                                                        else
+                                                                                                        {
+                                                                                                            if (Strings.InStr(c, "Komidin", CompareMethod.Binary) > 0)
+                                                                                                            {
+                                                                                                                x = true;
+                                                                                                                result = x;
+                                                                                                            }
+                                                                                                            else
+                                                                                                            {
+                                                                                                                if (Strings.InStr(c, "Kanepe", CompareMethod.Binary) > 0)
+                                                                                                                {
+                                                                                                                    x = true;
+                                                                                                                    result = x;
+                                                                                                                }
+                                                                                                                else
+                                                                                                                {
+                                                                                                                    if (Strings.InStr(c, "Konsol", CompareMethod.Binary) > 0)
+                                                                                                                    {
+                                                                                                                        x = true;
+                                                                                                                        result = x;
+                                                                                                                    }
+                                                                                                                    else
+                                                                                                                    {
+                                                                                                                        if (Strings.InStr(c, "Panel", CompareMethod.Binary) > 0)
+                                                                                                                        {
+                                                                                                                            x = true;
+                                                                                                                            result = x;
+                                                                                                                        }
+                                                                                                                        else
+                                                                                                                        {
+                                                                                                                            if (Strings.InStr(c, StringTable.StringTable.e6FBeOXFMA(918), CompareMethod.Binary) > 0)
+                                                                                                                            {
+                                                                                                                                x = true;
+                                                                                                                                result = x;
+                                                                                                                            }
+                                                                                                                            else
+                                                                                                                            {
+                                                                                                                                // When e is true, the search stops here and the last
+                                                                                                                                // three keywords are never checked. Those keywords
+                                                                                                                                // are only tested when e is false.
+                                                                                                                                if (e)
+                                                                                                                                {
+                                                                                                                                    result = x;
+                                                                                                                                }
+                                                                                                                                else
+                                                                                                                                {
+                                                                                                                                    if (Strings.InStr(c, "Çerçeve", CompareMethod.Binary) > 0)
+                                                                                                                                    {
+                                                                                                                                        x = true;
+                                                                                                                                        result = x;
+                                                                                                                                    }
+                                                                                                                                    else
+                                                                                                                                    {
+                                                                                                                                        if (Strings.InStr(c, "Pencere", CompareMethod.Binary) > 0)
+                                                                                                                                        {
+                                                                                                                                            x = true;
+                                                                                                                                            result = x;
+                                                                                                                                        }
+                                                                                                                                        else
+                                                                                                                                        {
+                                                                                                                                            if (Strings.InStr(c, "Top Sürme", CompareMethod.Binary) > 0)
+                                                                                                                                            {
+                                                                                                                                                x = true;
+                                                                                                                                                result = x;
+                                                                                                                                            }
+                                                                                                                                            else
+                                                                                                                                            {
+                                                                                                                                                result = x;
+                                                                                                                                            }
+                                                                                                                                        }
+                                                                                                                                    }
+                                                                                                                                }
+                                                                                                                            }
+                                                                                                                        }
+                                                                                                                    }
+                                                                                                                }
+                                                                                                            }
+                                                                                                        }
+                                                                                                    }
+                                                                                                }
+                                                                                            }
+                                                                                        }
+                                                                                    }
+                                                                                }
+                                                                            }
+                                                                        }
+                                                                    }
+                                                                }
+                                                            }
+                                                        }
+                                                    }
+                                                }
+                                            }
+                                        }
+                                    }
+                                }
+                            }
+                        }
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                // If an error occurs, it is shown in a message box and the method returns the
+                // value of x at that moment, which is false unless a match was already set.
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+                result = x;
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Loads the licence from the local SQLite store and turns its type into a number in
+        /// elapsedTicks. An empty type gives 0, Trial-14 gives 1, Trial gives 2, Individual gives
+        /// 3, Corporate gives 4 and MultiDepth gives 5.
+        /// </summary>
+        public static void LoadLicenseStatus()
+        {
+            string keytype = "";
+            string activatekey = "";
+            string kidlicencekey = "";
+            try
+            {
+                string AssemblyKey;
+                AssemblyKey = "";
+                keytype = "";
+                activatekey = "";
+                // The key is the run-model prefix followed by the literal text "kidlicencekey".
+                // The assembly key, key type and activation key are all passed in as empty
+                // strings.
+                kidlicencekey = (LicenseConfig.clsrunmodel.original + "kidlicencekey");
+                License.edbtype dbtype = License.edbtype.sqlite;
+                LicenseInfo = new License(AssemblyKey, kidlicencekey, keytype, activatekey, dbtype, "destmcbox");
+                LicenseInfo.LoadValues();
+                string LicenseType = LicenseInfo.LicenseType;
+                // This is an ordinal comparison that respects case, so "trial" does not match
+                // "Trial".
+                if (Operators.CompareString(LicenseType, "", false) == 0)
+                {
+                    ReportDates.ReportHelpers.elapsedTicks = 0L;
+                }
+                else
+                {
+                    if (Operators.CompareString(LicenseType, "Trial-14", false) == 0)
+                    {
+                        ReportDates.ReportHelpers.elapsedTicks = 1L;
+                    }
+                    else
+                    {
+                        if (Operators.CompareString(LicenseType, "Trial", false) == 0)
+                        {
+                            ReportDates.ReportHelpers.elapsedTicks = 2L;
+                        }
+                        else
+                        {
+                            if (Operators.CompareString(LicenseType, "Individual", false) == 0)
+                            {
+                                ReportDates.ReportHelpers.elapsedTicks = 3L;
+                            }
+                            else
+                            {
+                                if (Operators.CompareString(LicenseType, "Corporate", false) == 0)
+                                {
+                                    ReportDates.ReportHelpers.elapsedTicks = 4L;
+                                }
+                                else
+                                {
+                                    if (Operators.CompareString(LicenseType, "MultiDepth", false) == 0)
+                                    {
+                                        ReportDates.ReportHelpers.elapsedTicks = 5L;
+                                    }
+                                    else
+                                    {
+                                        // Any unknown type only shows a message, and elapsedTicks
+                                        // keeps whatever value it had before.
+                                        Interaction.MsgBox("Hatali anahtar. Lisans anahtarinizi destek@vendor.example adresinden ya da +90 000 000 00 00 numarali telefondan edininiz.", MsgBoxStyle.Critical, "Sistemden Çıkılacak.");
+                                    }
+                                }
+                            }
+                        }
+                    }
+                }
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+            }
+        }
+        /// <summary>
+        /// UseShellExecute lets the file open in the program registered for its type, not only in
+        /// executables. The window style is a request to open maximised.
+        /// </summary>
+        public static void OpenFileExternally(string c)
+        {
+
+            try
+            {
+                Process process = new Process();
+                ProcessStartInfo processStartInfo = new ProcessStartInfo();
+                processStartInfo.FileName = c;
+                
+                processStartInfo.UseShellExecute = true;
+                processStartInfo.WindowStyle = ProcessWindowStyle.Maximized;
+                process.StartInfo = processStartInfo;
+                // The static Start call ignores the process object, so that object is created only
+                // to be disposed.
+                Process.Start(processStartInfo);
+                process.Dispose();
+                processStartInfo = null;
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+            }
+        }
+        /// <summary>
+        /// Reads a single value from the local database and stores it as the serial number. A
+        /// DBNull result becomes an empty string. On failure, a message is shown and the serial
+        /// number is left unchanged.
+        /// </summary>
+        public static void LoadSerialNumber()
+        {
+            try
+            {
+                // The query text is built from string-table pieces ending in the number 3. It
+                // differs from the currency query only in its middle piece and its final number.
+                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1370) + Conversions.ToString(3)));
+                // Conversions.ToString already turns DBNull into an empty string, so when this
+                // check runs, A_ is always a string.
+                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
+                SetSerialNumber(text);
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+            }
+        }
+        /// <summary>
+        /// Works the same way as LoadSerialNumber, but uses a different middle piece and the number
+        /// 2, and stores the result in Currency.
+        /// </summary>
+        public static void LoadCurrency()
+        {
+            try
+            {
+                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1454) + Conversions.ToString(2)));
+                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
+                AppStartup2.Currency = text;
+            }
+            catch (Exception ex)
+            {
+                ProjectData.SetProjectError(ex);
+                Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
+                ProjectData.ClearProjectError();
+            }
+        }
+    }
+}

@@ -1,0 +1,92 @@
+using CuboidModels;
+using CuboidPacking;
+using System.Collections.Generic;
+
+namespace Boxes
+{
+    /// <summary>
+    /// Wraps the packer's box list with two views: one for the plain box list and one grouped.
+    /// Every change to the list is followed by refreshing all three views so the screen matches the
+    /// data.
+    /// </summary>
+    internal class BoxCollectionView
+    {
+        private CuboidPacker _optimization;
+        System.ComponentModel.ICollectionView _OptimizeProducts;
+        public System.ComponentModel.ICollectionView GetBoxView()
+        {
+            return _OptimizeProducts;
+        }
+        public void SetBoxView(System.ComponentModel.ICollectionView value)
+        {
+            _OptimizeProducts = value;
+        }
+        System.ComponentModel.ICollectionView _GroupedBoxes;
+        public System.ComponentModel.ICollectionView GroupedBoxes
+        {
+            get
+            {
+                return _GroupedBoxes;
+            }
+            set
+            {
+                _GroupedBoxes = value;
+            }
+        }
+
+        /// <summary>
+        /// Empties the list first, then reloads from an empty file name, and only then refreshes
+        /// the default view, the box view and the grouped view, in that order. Both views must
+        /// already be set, or the refresh calls throw.
+        /// </summary>
+        public void ClearAllBoxes()
+        {
+            _optimization.GetAllCuboids().Clear();
+            _optimization.LoadCuboidsFromFile("");
+            System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+            GetBoxView().Refresh();
+            GroupedBoxes.Refresh();
+        }
+
+        /// <summary>
+        /// Sets the comparison mode to zero before removing, because Remove finds the box through
+        /// the cuboid's equality check. The views are refreshed only when a box was actually
+        /// removed, and the result tells the caller whether it was found.
+        /// </summary>
+        public bool TryRemoveBox(Cuboid B)
+        {
+            Cuboid.comparisonMode = 0;
+            bool success = _optimization.GetAllCuboids().Remove(B);
+            if (success)
+            {
+                System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+                GetBoxView().Refresh();
+                GroupedBoxes.Refresh();
+            }
+            return success;
+        }
+        /// <summary>
+        /// Unlike TryRemoveBox, this leaves the comparison mode as it is and always refreshes the
+        /// views, even when the box was not in the list.
+        /// </summary>
+        public void RemoveBox(Cuboid B)
+        {
+            _optimization.GetAllCuboids().Remove(B);
+            System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+            GetBoxView().Refresh();
+            GroupedBoxes.Refresh();
+        }
+        /// <summary>
+        /// Returns a new list holding every box whose MultiDepthBox equals the given group number.
+        /// When no box matches, the list is empty.
+        /// </summary>
+        public List<Cuboid> FindBoxesByDepth(int MultiDepthBoxNo)
+        {
+            return _optimization.GetAllCuboids().FindAll(x => x.MultiDepthBox == MultiDepthBoxNo);
+        }
+
+
+
+
+    }
+}

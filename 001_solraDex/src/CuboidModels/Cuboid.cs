@@ -1,0 +1,400 @@
+using System;
+using System.ComponentModel;
+
+namespace CuboidModels
+{
+    /// <summary>
+    /// Box with float sizes compared under a process-wide comparison mode; equality changes
+    /// whenever the static comparisonMode or tolerances change, so results from hash-based
+    /// collections may go stale.
+    /// </summary>
+    internal class Cuboid : IEquatable<Cuboid>, INotifyPropertyChanged, IComparable<Cuboid>
+    {
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        public float XLength
+        {
+            get
+            {
+                return this.xLength;
+            }
+            set
+            {
+                this.xLength = value;
+                this.OnPropertyChanged(StringTable.StringTable.e6FBeOXFMA(1594));
+            }
+        }
+
+        public float YHeight
+        {
+            get
+            {
+                return this.yHeight;
+            }
+            set
+            {
+                this.yHeight = value;
+                this.OnPropertyChanged(StringTable.StringTable.e6FBeOXFMA(1628));
+            }
+        }
+
+        public float ZDepth
+        {
+            get
+            {
+                return this.zDepth;
+            }
+            set
+            {
+                this.zDepth = value;
+                this.OnPropertyChanged(StringTable.StringTable.e6FBeOXFMA(1612));
+            }
+        }
+
+        public string CuboidID
+        {
+            get
+            {
+                return this.cuboidId;
+            }
+            set
+            {
+                this.cuboidId = value;
+                this.OnPropertyChanged(StringTable.StringTable.e6FBeOXFMA(4032));
+            }
+        }
+
+        public string YHeigthWithMulti
+        {
+            get
+            {
+                // With no positive multi length, only the height is shown.
+                if (!(this.GetMultiLength() > 0f))
+                {
+                    return this.YHeight.ToString();
+                }
+                return this.GetMultiLength().ToString() + StringTable.StringTable.e6FBeOXFMA(828) + this.YHeight.ToString() + StringTable.StringTable.e6FBeOXFMA(834);
+            }
+        }
+
+        public string LengthWidth
+        {
+            get
+            {
+                // A count of zero or less selects the plain caption.
+                if (this.multiDepthBox <= 0)
+                {
+                    return StringTable.StringTable.e6FBeOXFMA(4052);
+                }
+                return StringTable.StringTable.e6FBeOXFMA(4078) + this.multiDepthBox.ToString() + StringTable.StringTable.e6FBeOXFMA(858) + this.xLength.ToString() + StringTable.StringTable.e6FBeOXFMA(4106) + this.zDepth.ToString();
+            }
+        }
+
+        public string GroupDesc
+        {
+            get
+            {
+                if (this.multiDepthBox <= 0)
+                {
+                    return StringTable.StringTable.e6FBeOXFMA(4116);
+                }
+                return StringTable.StringTable.e6FBeOXFMA(4146) + this.xLength.ToString() + StringTable.StringTable.e6FBeOXFMA(4106) + this.zDepth.ToString();
+            }
+        }
+
+        public string Color
+        {
+            get
+            {
+                return this.color;
+            }
+            set
+            {
+                this.color = value;
+            }
+        }
+
+        public bool IsFragile
+        {
+            get
+            {
+                return this.isFragile;
+            }
+            set
+            {
+                this.isFragile = value;
+            }
+        }
+
+        public int MultiDepthBox
+        {
+            get
+            {
+                return this.multiDepthBox;
+            }
+            set
+            {
+                this.multiDepthBox = value;
+                this.OnPropertyChanged(StringTable.StringTable.e6FBeOXFMA(4174));
+            }
+        }
+
+        public float FlapSize
+        {
+            get
+            {
+                return this.flapSize;
+            }
+            set
+            {
+                this.flapSize = value;
+            }
+        }
+
+        public bool IsMultiDepth
+        {
+            get
+            {
+                return this.isMultiDepth;
+            }
+            set
+            {
+                this.isMultiDepth = value;
+            }
+        }
+
+        public float GetMultiLength()
+        {
+            return this.multiLength;
+        }
+
+        public void SetMultiLength(float value)
+        {
+            this.multiLength = value;
+        }
+
+        /// <summary>
+        /// Returns the box this one was derived from, or itself when none is recorded.
+        /// </summary>
+        public Cuboid GetOriginal()
+        {
+            bool flag = this.original == null;
+            Cuboid result;
+            if (flag)
+            {
+                result = this;
+            }
+            else
+            {
+                result = this.original;
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Sums sizes and padding in place; used to grow one box by another, so the argument must
+        /// not be null.
+        /// </summary>
+        public void Add(Cuboid c)
+        {
+            this.xLength += c.xLength;
+            this.yHeight += c.yHeight;
+            this.zDepth += c.zDepth;
+            this.padding += c.padding;
+        }
+
+        public override string ToString()
+        {
+            return "Length: " + this.xLength + ", Height: " + this.yHeight + ", Depth (Z): " + this.zDepth;
+        }
+
+        public string ToSizeString()
+        {
+            return this.xLength + " X " + this.zDepth + " X " + this.yHeight;
+        }
+
+        public bool Equals(Cuboid c)
+        {
+            bool result;
+            if (c == null)
+            {
+                result = false;
+            }
+            else
+            {
+                switch (Cuboid.comparisonMode)
+                {
+                    case 1:
+                        // Mode 1 tries all six orientations of the other box; true if any one lies
+                        // inside this box within margin and tolerance on every axis.
+                        result = (this.Fits(c.xLength, c.yHeight, c.zDepth) || this.Fits(c.yHeight, c.xLength, c.zDepth) || this.Fits(c.zDepth, c.yHeight, c.xLength) || this.Fits(c.xLength, c.zDepth, c.yHeight) || this.Fits(c.zDepth, c.xLength, c.yHeight) || this.Fits(c.yHeight, c.zDepth, c.xLength));
+                        break;
+                    case 2:
+                        result = this.MatchesXY(c.xLength, c.yHeight);
+                        break;
+                    case 3:
+                        result = this.MatchesXY(c.yHeight, c.xLength);
+                        break;
+                    case 4:
+                        result = this.MatchesXZ(c.xLength, c.zDepth);
+                        break;
+                    case 5:
+                        result = this.MatchesXZ(c.zDepth, c.xLength);
+                        break;
+                    case 6:
+                        result = this.MatchesYZ(c.yHeight, c.zDepth);
+                        break;
+                    case 7:
+                        result = this.MatchesYZ(c.zDepth, c.yHeight);
+                        break;
+                    case 8:
+                        // Modes 8 to 10 test one axis only, against a single margin rather than
+                        // the double margin used by Fits and the Matches methods.
+                        result = (Math.Ceiling((double)(this.xLength - (c.xLength + this.padding))) == (double)(Cuboid.margin + Cuboid.xTolerance));
+                        break;
+                    case 9:
+                        result = (Math.Ceiling((double)(this.yHeight - (c.yHeight + this.padding))) == (double)(Cuboid.margin + Cuboid.yTolerance));
+                        break;
+                    case 10:
+                        result = (Math.Ceiling((double)(this.zDepth - (c.zDepth + this.padding))) == (double)(Cuboid.margin + Cuboid.zTolerance));
+                        break;
+                    default:
+                        // Default mode is exact match on all three sizes plus the multi-depth
+                        // count; padding, colour and flags are ignored.
+                        result = (this.multiDepthBox == c.multiDepthBox && this.xLength == c.xLength && this.zDepth == c.zDepth && this.yHeight == c.yHeight);
+                        break;
+                }
+            }
+            return result;
+        }
+
+        public bool Fits(float c, float e, float x)
+        {
+            // The gap on each axis must lie in [2*margin, 2*margin + tolerance]. Example: margin
+            // 1, xTolerance 3, xLength 20, c 15, padding 0 gives gap 5, which fails since 5 > 5 is
+            // false only at 5; gap 6 would fail.
+            float num = this.xLength - (c + this.padding);
+            float num2 = this.yHeight - (e + this.padding);
+            float num3 = this.zDepth - (x + this.padding);
+            return (num >= 2f * Cuboid.margin && num <= 2f * Cuboid.margin + Cuboid.xTolerance) && (num2 >= 2f * Cuboid.margin && num2 <= 2f * Cuboid.margin + Cuboid.yTolerance && num3 >= 2f * Cuboid.margin && num3 <= 2f * Cuboid.margin + Cuboid.zTolerance);
+        }
+
+        public bool MatchesXY(float c, float e)
+        {
+            // Gaps are rounded up before an exact compare, so with margin 1 and xTolerance 2 a gap
+            // of 3.2 rounds to 4 and matches, while a gap of exactly 3 does not.
+            float num = this.xLength - (c + this.padding);
+            float num2 = this.yHeight - (e + this.padding);
+            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.yTolerance);
+        }
+
+        public bool MatchesXZ(float c, float e)
+        {
+            float num = this.xLength - (c + this.padding);
+            float num2 = this.zDepth - (e + this.padding);
+            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
+        }
+
+        public bool MatchesYZ(float c, float e)
+        {
+            float num = this.yHeight - (c + this.padding);
+            float num2 = this.zDepth - (e + this.padding);
+            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.yTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
+        }
+
+        /// <summary>
+        /// Delegates to the mode-dependent Equals, so object equality follows comparisonMode too.
+        /// </summary>
+        public override bool Equals(object c)
+        {
+            bool result;
+            if (c == null)
+            {
+                result = false;
+            }
+            else
+            {
+                Cuboid cuboido = c as Cuboid;
+                bool flag = cuboido != null;
+                if (flag)
+                {
+                    result = this.Equals(cuboido);
+                }
+                else
+                {
+                    result = false;
+                }
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Hash uses only the ID while Equals uses sizes, so two boxes can be equal with different
+        /// hashes; a null ID throws here.
+        /// </summary>
+        public override int GetHashCode()
+        {
+            return this.cuboidId.GetHashCode();
+        }
+
+        private void OnPropertyChanged(string c)
+        {
+            bool flag = this.PropertyChanged != null;
+            if (flag)
+            {
+                this.PropertyChanged(this, new PropertyChangedEventArgs(c));
+            }
+        }
+
+        /// <summary>
+        /// Orders by the sum of the three sizes, so boxes of different shape with equal sums
+        /// compare as 0; a null argument throws.
+        /// </summary>
+        public int CompareTo(Cuboid c)
+        {
+            return (this.xLength + this.zDepth + this.yHeight).CompareTo(c.xLength + c.zDepth + c.yHeight);
+        }
+
+        public static int comparisonMode;
+
+        public static float xTolerance;
+
+        public static float yTolerance;
+
+        public static float zTolerance;
+
+        public static float spacingMargin;
+
+        public static float margin;
+
+        private float xLength;
+
+        private float yHeight;
+
+        private float zDepth;
+
+        private float flapSize;
+
+        private float multiLength;
+
+        private bool isMultiDepth = false;
+
+        private bool isFragile = false;
+
+        private float padding = 0f;
+
+        private Cuboid original;
+
+        public bool isRotatable = false;
+
+        public bool isStackable = false;
+
+        public bool isFlipped = false;
+
+        private string cuboidId = "";
+
+        private string color = "F";
+
+        private int multiDepthBox = 0;
+    }
+}
