@@ -8,6 +8,7 @@ Imports Strs = TRpiHIALouWYIDgq8N.j0pCsdL8KflkZy807d
     Enum edbtype
         Access = 1
         Sql
+        sqlite
     End Enum
 
     Enum Slots
@@ -82,6 +83,24 @@ Imports Strs = TRpiHIALouWYIDgq8N.j0pCsdL8KflkZy807d
 
     Private Property SecurityID As String
     Private Property VerificationID As String
+
+    ''' <summary>
+    ''' The local store's server, password, login and security id, its type and name; the licence
+    ''' server's settings come from the program's settings (appSettings LicenseServerDb*).
+    ''' </summary>
+    Public Sub New(ByVal server As String, ByVal password As String, ByVal login As String, ByVal securitykey As String, ByVal dbtype As edbtype, ByVal dbname As String)
+        Me.DbServer = server
+        Me.Dbpassword = password
+        Me.Dblogin = login
+        Me.SecurityID = securitykey
+        Me.Dbtype = dbtype
+        Me.Dbname = dbname
+        RandomNumber = New System.Random()
+        ServerDbServer = System.Configuration.ConfigurationManager.AppSettings("LicenseServerDbServer")
+        ServerDbname = System.Configuration.ConfigurationManager.AppSettings("LicenseServerDbName")
+        ServerDblogin = System.Configuration.ConfigurationManager.AppSettings("LicenseServerDbLogin")
+        ServerDbpassword = System.Configuration.ConfigurationManager.AppSettings("LicenseServerDbPassword")
+    End Sub
 
     Public ReadOnly Property Registrationdate As String
         Get
@@ -832,7 +851,7 @@ Imports Strs = TRpiHIALouWYIDgq8N.j0pCsdL8KflkZy807d
                     Dim MaxDate As String = dencrypt(cs.GetSingleValue(Strs.vtuKEDT2DS(7308) & Slots.ExpiryDate))
                     cs.CommitTransaction()
                     If MaxDate <> "" Then
-                        retValue = DateDiff(DateInterval.Day, Rdate, MaxDate, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
+                        retValue = DateDiff(DateInterval.Day, Rdate, CDate(MaxDate), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                     End If
                 End If
 
@@ -873,7 +892,7 @@ Imports Strs = TRpiHIALouWYIDgq8N.j0pCsdL8KflkZy807d
                     Dim MaxDate As String = cs.GetSingleValue(Strs.vtuKEDT2DS(7464) & Me.ProID)
                     cs.CommitTransaction()
                     If MaxDate <> "" Then
-                        retValue = DateDiff(DateInterval.Day, Rdate, MaxDate, FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
+                        retValue = DateDiff(DateInterval.Day, Rdate, CDate(MaxDate), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                     End If
                 End If
                 retValue2 = retValue

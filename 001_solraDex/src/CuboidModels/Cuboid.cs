@@ -12,6 +12,30 @@ namespace CuboidModels
     {
         public event PropertyChangedEventHandler PropertyChanged;
 
+        public Cuboid()
+        {
+        }
+
+        /// <summary>
+        /// Takes over the box's sizes and flags and records the box it was derived from.
+        /// </summary>
+        public Cuboid(Cuboid box, Cuboid original)
+        {
+            xLength = box.xLength;
+            yHeight = box.yHeight;
+            zDepth = box.zDepth;
+            flapSize = box.flapSize;
+            multiLength = box.multiLength;
+            padding = box.padding;
+            multiDepthBox = box.multiDepthBox;
+            isMultiDepth = box.isMultiDepth;
+            isFragile = box.isFragile;
+            isRotatable = box.isRotatable;
+            isStackable = box.isStackable;
+            isFlipped = box.isFlipped;
+            this.original = original;
+        }
+
         public float XLength
         {
             get
@@ -364,6 +388,8 @@ namespace CuboidModels
         public static float zTolerance;
 
         public static float spacingMargin;
+
+        public static float wallThickness;
 
         public static float margin;
 

@@ -1,4 +1,4 @@
-using CombinationKeys;
+using App.Layout;
 using CuboidModels;
 using Layouts;
 using Placements;

@@ -1,0 +1,19 @@
+namespace AppShell
+{
+    internal sealed partial class AppStartup2
+    {
+        public enum StartupMode
+        {
+            Standard,
+            Alternate,
+            LoginSuccessforAdministration
+        }
+
+        private static string _licenseStatus;
+
+        public static void SetLicenseStatus(string c)
+        {
+            _licenseStatus = c;
+        }
+    }
+}

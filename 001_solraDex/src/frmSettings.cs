@@ -1,0 +1,10 @@
+/// <summary>
+/// Where the packing configuration (margins and rules) is kept, beside the program.
+/// </summary>
+internal static class frmSettings
+{
+    public static string ConfigFile
+    {
+        get { return System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, LicenseConfig.Setting("ConfigFile")); }
+    }
+}

@@ -1,0 +1,60 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+
+/// <summary>
+/// Answers the program's message boxes while a test drives its forms: each box that opens is
+/// recorded and closed with the next queued answer (OK when none is left).
+/// </summary>
+internal sealed class Dialogs : IDisposable
+{
+    public readonly List<string> Texts = new List<string>();
+    private readonly Queue<DialogResult> answers;
+    private readonly HashSet<Form> seen = new HashSet<Form>();
+    private readonly System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 50 };
+    public Func<Form, bool> Other;
+
+    public Dialogs(params DialogResult[] answers)
+    {
+        this.answers = new Queue<DialogResult>(answers);
+        timer.Tick += Tick;
+        timer.Start();
+    }
+
+    private void Tick(object sender, EventArgs e)
+    {
+        foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
+        {
+            if (!f.Visible || seen.Contains(f)) continue;
+            if (f.GetType().Name == "MessageBoxForm")
+            {
+                seen.Add(f);
+                Texts.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f));
+                f.DialogResult = answers.Count > 0 ? answers.Dequeue() : DialogResult.OK;
+            }
+            else if (Other != null && Other(f))
+            {
+                seen.Add(f);
+            }
+        }
+    }
+
+    public static void PumpUntil(Func<bool> done, int milliseconds = 15000)
+    {
+        Stopwatch watch = Stopwatch.StartNew();
+        while (!done() && watch.ElapsedMilliseconds < milliseconds)
+        {
+            Application.DoEvents();
+            Thread.Sleep(10);
+        }
+    }
+
+    public void Dispose()
+    {
+        timer.Dispose();
+    }
+}
