@@ -45,8 +45,11 @@ namespace Infragistics.Win.Misc
     public enum GroupBoxBorderStyle { RectangularSolid }
     public enum GroupBoxHeaderPosition { LeftOutsideBorder }
 
-    public class UltraGroupBox : Panel
+    public class UltraGroupBox : Panel, System.ComponentModel.ISupportInitialize
     {
+        public void BeginInit() { }
+        public void EndInit() { }
+
         private Appearance _appearance;
 
         public Appearance Appearance

@@ -22,19 +22,19 @@ namespace ApplicationRoot
             private static solraDex.frmRegister _frmRegister;
             private static frmAMCExpired _frmAMCExpired;
 
-            private static T Get<T>(ref T form) where T : Form, new()
+            private static T Get<T>(ref T form, System.Func<T> create) where T : Form
             {
                 if (form == null || form.IsDisposed)
                 {
-                    form = new T();
+                    form = create();
                 }
                 return form;
             }
 
-            public static frmWelcomeSplash frmWelcomeSplash { get { return Get(ref _frmWelcomeSplash); } }
-            public static solraDex.frmMain frmMain { get { return Get(ref _frmMain); } }
-            public static solraDex.frmRegister frmRegister { get { return Get(ref _frmRegister); } }
-            public static frmAMCExpired frmAMCExpired { get { return Get(ref _frmAMCExpired); } }
+            public static frmWelcomeSplash frmWelcomeSplash { get { return Get(ref _frmWelcomeSplash, () => new frmWelcomeSplash()); } }
+            public static solraDex.frmMain frmMain { get { return Get(ref _frmMain, () => new solraDex.frmMain()); } }
+            public static solraDex.frmRegister frmRegister { get { return Get(ref _frmRegister, () => new solraDex.frmRegister()); } }
+            public static frmAMCExpired frmAMCExpired { get { return Get(ref _frmAMCExpired, () => new frmAMCExpired()); } }
         }
     }
 }
