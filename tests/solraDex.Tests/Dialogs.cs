@@ -58,3 +58,33 @@ internal sealed class Dialogs : IDisposable
         timer.Dispose();
     }
 }
+
+/// <summary>
+/// Reaches a form's designer fields and handlers the way its own events do.
+/// </summary>
+internal static class Ui
+{
+    private const BindingFlags Any = BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance | BindingFlags.Static;
+
+    public static T Get<T>(object owner, string name)
+    {
+        return (T)owner.GetType().GetField(name, Any).GetValue(owner);
+    }
+
+    public static object Call(object owner, string name, params object[] args)
+    {
+        try
+        {
+            return owner.GetType().GetMethod(name, Any).Invoke(owner, args);
+        }
+        catch (TargetInvocationException e)
+        {
+            throw e.InnerException;
+        }
+    }
+
+    public static void Click(object owner, string handler)
+    {
+        Call(owner, handler, owner, EventArgs.Empty);
+    }
+}

@@ -9,5 +9,5 @@ CREATE TABLE CompanyDetails (ADMIN integer);
 CREATE TABLE tblIMS_BoxTypes (id integer primary key, prefix varchar(100), CompanyId integer);
 INSERT INTO emp_EMP_NE (code, name, xtz, role) VALUES ('demo', 'pass', -1, NULL);
 INSERT INTO no_Company_NE (CFCNoS) VALUES (1);
-INSERT INTO ControlPanel (CPId) VALUES (3);
+INSERT INTO ControlPanel (CPId, BackupPassword) VALUES (3, '');
 INSERT INTO Filelocation (ID, ISVALID) VALUES (3, 0);
