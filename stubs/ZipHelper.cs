@@ -17,12 +17,13 @@ namespace KellermanSoftware.SharpZipWrapper
             zipFileName = zipFileName.Replace('\\', '/');
             folder = folder.Replace('\\', '/').TrimEnd('/');
             string pattern = string.IsNullOrEmpty(fileMask) ? "*" : fileMask;
-            using (ZipArchive zip = ZipFile.Open(zipFileName, File.Exists(zipFileName) ? ZipArchiveMode.Update : ZipArchiveMode.Create))
+            bool exists = File.Exists(zipFileName);
+            using (ZipArchive zip = ZipFile.Open(zipFileName, exists ? ZipArchiveMode.Update : ZipArchiveMode.Create))
             {
                 foreach (string file in Directory.GetFiles(folder, pattern, recurse ? SearchOption.AllDirectories : SearchOption.TopDirectoryOnly))
                 {
                     string name = file.Substring(folder.Length + 1).Replace('\\', '/');
-                    zip.GetEntry(name)?.Delete();
+                    if (exists) zip.GetEntry(name)?.Delete();
                     zip.CreateEntryFromFile(file, name);
                 }
             }

@@ -27,6 +27,8 @@ internal sealed class Dialogs : IDisposable
 
     private void Tick(object sender, EventArgs e)
     {
+
+
         foreach (Form f in Application.OpenForms.Cast<Form>().ToList())
         {
             if (!f.Visible || seen.Contains(f)) continue;
@@ -43,6 +45,36 @@ internal sealed class Dialogs : IDisposable
         }
     }
 
+    /// <summary>
+    /// Answers the next folder or file picker with the path, or cancels it when path is null.
+    /// </summary>
+    public void Pick(string path)
+    {
+        Other = f =>
+        {
+            FieldInfo owner = f.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance);
+            if (owner == null) return false;
+            object dialog = owner.GetValue(f);
+            if (dialog is FolderBrowserDialog)
+                typeof(FolderBrowserDialog).GetField("selectedPath", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(dialog, path ?? "");
+            else
+                typeof(FileDialog).GetField("fileNames", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(dialog, path == null ? null : new[] { path });
+            f.DialogResult = path == null ? DialogResult.Cancel : DialogResult.OK;
+            return true;
+        };
+    }
+
+    private bool absorbExit;
+
+    /// <summary>
+    /// On dispose, takes the quit that an Application.Exit leaves on the queue, so the test host's
+    /// later dialogs still run.
+    /// </summary>
+    public void AbsorbExit()
+    {
+        absorbExit = true;
+    }
+
     public static void PumpUntil(Func<bool> done, int milliseconds = 15000)
     {
         Stopwatch watch = Stopwatch.StartNew();
@@ -56,6 +88,7 @@ internal sealed class Dialogs : IDisposable
     public void Dispose()
     {
         timer.Dispose();
+        if (absorbExit) Application.DoEvents();
     }
 }
 
