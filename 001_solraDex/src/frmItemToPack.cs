@@ -69,7 +69,7 @@ public class frmItemToPack : Form
                     fragilePadding = config.MinFragilePadding;
                 }
 
-                ((solraDex.window1)System.Windows.Application.Current.MainWindow).doPacking(length, width, height, fragilePadding, marginX, marginY, marginZ, minOverlap, 0);
+                PackInMainWindow(length, width, height, fragilePadding, marginX, marginY, marginZ, minOverlap);
             }
             catch (Exception)
             {
@@ -79,6 +79,13 @@ public class frmItemToPack : Form
 
             Close();
         }
+    }
+
+    // Kept apart from btnOK_Click so that a runtime without WPF fails here, inside its try, and
+    // not when the handler itself is compiled.
+    private static void PackInMainWindow(float length, float width, float height, float fragilePadding, float marginX, float marginY, float marginZ, float minOverlap)
+    {
+        ((solraDex.window1)System.Windows.Application.Current.MainWindow).doPacking(length, width, height, fragilePadding, marginX, marginY, marginZ, minOverlap, 0);
     }
 
     private void btnCancel_Click(object c, EventArgs e)
