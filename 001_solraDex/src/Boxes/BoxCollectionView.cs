@@ -12,6 +12,19 @@ namespace Boxes
     internal class BoxCollectionView
     {
         private CuboidPacker _optimization;
+
+        /// <summary>
+        /// Loads the packer's boxes and makes the box view over them and the view grouped by
+        /// GroupDesc.
+        /// </summary>
+        public BoxCollectionView()
+        {
+            _optimization = new CuboidPacker();
+            _optimization.LoadCuboidsFromFile("");
+            SetBoxView(new System.Windows.Data.ListCollectionView(_optimization.GetAllCuboids()));
+            GroupedBoxes = new System.Windows.Data.ListCollectionView(_optimization.GetAllCuboids());
+            GroupedBoxes.GroupDescriptions.Add(new System.Windows.Data.PropertyGroupDescription("GroupDesc"));
+        }
         System.ComponentModel.ICollectionView _OptimizeProducts;
         public System.ComponentModel.ICollectionView GetBoxView()
         {

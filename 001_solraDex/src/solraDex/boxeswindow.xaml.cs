@@ -44,6 +44,7 @@ namespace solraDex
 
             BT3dBoxes = new BoxCollectionView();
             this.DataContext = BT3dBoxes;
+            BoxesGrid.ItemsSource = BT3dBoxes.GetBoxView();
         }
 
         #region Helper Methods
@@ -148,30 +149,30 @@ namespace solraDex
             string line = "";
             foreach (KeyValuePair<string, List<Cuboid>> group in groups)
             {
-                // Groups whose key contains "SINGLE" write one line per box as "XLength ZDepth
-                // YHeight", in the same order Save_Click appends them.
+                // Groups whose key contains "SINGLE" write one line per box as
+                // "XLengthxZDepthxYHeight", in the same order Save_Click appends them.
                 if (group.Key.Contains("SINGLE"))
                 {
                     for (int i = 0; i < group.Value.Count; i++)
                     {
-                        bf.WriteLine(group.Value[i].XLength + " " + group.Value[i].ZDepth + " " + group.Value[i].YHeight);
+                        bf.WriteLine(group.Value[i].XLength + "x" + group.Value[i].ZDepth + "x" + group.Value[i].YHeight);
                     }
                     continue;
                 }
 
-                // For a stepped box the line is the key text after ':' followed by the first
-                // height, then a space and the remaining heights joined by commas. For example,
-                // key "a:30 20" with heights 10, 8, 6 gives "30 20 10 8,6". This assumes
-                // group.Value[0] holds the first height and that the key contains ':'.
-                line = group.Key.Split(':')[1];
-                line = line + " " + group.Value[0].YHeight;
-                line = line + " ";
+                // For a stepped box the line is the length and depth of its first step followed
+                // by all heights in parentheses, joined by commas, as LoadCuboidsFromFile reads
+                // it. For example, 30 x 20 with heights 10, 8, 6 gives "30x20x(10,8,6)". This
+                // assumes group.Value[0] holds the first height.
+                line = group.Value[0].XLength + "x" + group.Value[0].ZDepth + "x(";
+                line = line + group.Value[0].YHeight;
+                line = line + ",";
                 for (int i = 1; i < group.Value.Count; i++)
                 {
                     line = line + group.Value[i].YHeight + ",";
                 }
                 line = line.TrimEnd(',');
-                line = line + Environment.NewLine;
+                line = line + ")";
                 bf.WriteLine(line);
             }
             bf.Flush();
@@ -200,7 +201,7 @@ namespace solraDex
                 if (!File.Exists("boxes-previous.txt"))
                     File.Copy("boxes.txt", "boxes-previous.txt");
                 StreamWriter bf = File.AppendText("boxes.txt");
-                bf.WriteLine(c.XLength.ToString() + " " + c.ZDepth + " " + c.YHeight);
+                bf.WriteLine(c.XLength.ToString() + "x" + c.ZDepth + "x" + c.YHeight);
                 bf.Flush();
                 bf.Close();
                 System.Windows.MessageBox.Show("Saved Successfully!!!");
@@ -234,13 +235,13 @@ namespace solraDex
                 // MultiDepthBox is set to the row count plus one, and i keeps counting upward for
                 // each extra height so that each CuboidID differs.
                 Cuboid c = new Cuboid { MultiDepthBox = i + 1, CuboidID = DateTime.Now.ToLongTimeString() + i.ToString(), XLength = float.Parse(TxtLength.Text), ZDepth = float.Parse(TxtWidth.Text), YHeight = float.Parse(TxtHeight1.Text) };
-                // Builds the same line format that WriteToFile writes for stepped boxes: "L W H1
-                // H2,H3,...", with a space before the second height and commas after that.
-                string cuboid = TxtLength.Text + " " + TxtWidth.Text + " " + TxtHeight1.Text;
+                // Builds the same line format that WriteToFile writes for stepped boxes:
+                // "LxWx(H1,H2,H3,...)".
+                string cuboid = TxtLength.Text + "x" + TxtWidth.Text + "x(" + TxtHeight1.Text;
                 if (TxtHeight2.Text != "")
                 {
                     Cuboid d = new Cuboid(c, null) { CuboidID = DateTime.Now.ToLongTimeString() + (++i).ToString(), YHeight = float.Parse(TxtHeight2.Text) };
-                    cuboid = cuboid + " " + TxtHeight2.Text;
+                    cuboid = cuboid + "," + TxtHeight2.Text;
                 }
                 if (TxtHeight3.Text != "")
                 {
@@ -262,7 +263,7 @@ namespace solraDex
                     Cuboid d = new Cuboid(c, null) { CuboidID = DateTime.Now.ToLongTimeString() + (++i).ToString(), YHeight = float.Parse(TxtHeight6.Text) };
                     cuboid = cuboid + "," + TxtHeight6.Text;
                 }
-                string cuboidText = cuboid + Environment.NewLine;
+                string cuboidText = cuboid + ")";
                 if (!File.Exists("boxes-previous.txt"))
                     File.Copy("boxes.txt", "boxes-previous.txt");
 
