@@ -38,6 +38,28 @@ public class ControlPanelTests
     }
 
     [Fact]
+    public void MenusOpenOneControlPanelAndTheRegistrationForm()
+    {
+        using (Dialogs dialogs = new Dialogs())
+        {
+            dialogs.AbsorbExit();
+            solraDex.frmMain main = new solraDex.frmMain();
+            main.Show();
+            Ui.Click(main, "BackupMenuItem_Click");
+            frmControlPanel panel = AppConfig.SessionHolder.ControlPanelForm;
+            Assert.Same(main, panel.MdiParent);
+            Ui.Click(main, "BackupMenuItem_Click");
+            Assert.Same(panel, AppConfig.SessionHolder.ControlPanelForm);
+            panel.Close();
+            Assert.Null(AppConfig.SessionHolder.ControlPanelForm);
+            Ui.Click(main, "RegisterMenuItem_Click");
+            Assert.True(ApplicationRoot.WindowRegistry.WindowSet.frmRegister.Visible);
+            ApplicationRoot.WindowRegistry.WindowSet.frmRegister.Close();
+            main.Dispose();
+        }
+    }
+
+    [Fact]
     public void DefaultTestsWritingInAnExistingFolderOnly()
     {
         string folder = Path.Combine(Path.GetTempPath(), "cp-" + System.Guid.NewGuid().ToString("N"));
