@@ -1,8 +1,16 @@
 Public Class DataStoreTests
-    Private Shared Function NewStore() As clsDataStore
+    Implements IDisposable
+
+    Private ReadOnly file As String = IO.Path.Combine(IO.Path.GetTempPath(), "destmcbox-" & Guid.NewGuid().ToString("N") & ".db")
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(file)
+    End Sub
+
+    Private Function NewStore() As clsDataStore
         Dim cs As New clsDataStore
         cs.Dbtype = clsDataStore.edbtype.Sqlite
-        cs.Dbname = IO.Path.Combine(IO.Path.GetTempPath(), "destmcbox-" & Guid.NewGuid().ToString("N") & ".db")
+        cs.Dbname = file
         cs.UpdateStatement("create table slots (id integer primary key autoincrement, val text)")
         Return cs
     End Function
