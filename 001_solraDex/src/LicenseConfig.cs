@@ -4,7 +4,7 @@ using System.IO;
 
 /// <summary>
 /// The install's paths and run model, read from the program's settings (appSettings). A relative
-/// folder is taken from the program's own folder.
+/// path is taken from the program's own folder.
 /// </summary>
 internal static class LicenseConfig
 {
@@ -13,7 +13,7 @@ internal static class LicenseConfig
         return ConfigurationManager.AppSettings[name] ?? "";
     }
 
-    internal static string Folder(string name)
+    internal static string BesideProgram(string name)
     {
         return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Setting(name));
     }
@@ -25,11 +25,11 @@ internal static class LicenseConfig
 
     internal static class InstallPaths
     {
-        public static string DataPath { get { return Folder("DataPath"); } }
+        public static string DataPath { get { return BesideProgram("DataPath"); } }
     }
 
     internal static class Default
     {
-        public static string PrintPath { get { return Folder("PrintPath"); } }
+        public static string PrintPath { get { return BesideProgram("PrintPath"); } }
     }
 }

@@ -5,6 +5,6 @@ internal static class frmHelp
 {
     public static string HelpFilePath
     {
-        get { return System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, LicenseConfig.Setting("HelpFile")); }
+        get { return LicenseConfig.BesideProgram("HelpFile"); }
     }
 }

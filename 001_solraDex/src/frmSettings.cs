@@ -5,6 +5,6 @@ internal static class frmSettings
 {
     public static string ConfigFile
     {
-        get { return System.IO.Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, LicenseConfig.Setting("ConfigFile")); }
+        get { return LicenseConfig.BesideProgram("ConfigFile"); }
     }
 }
