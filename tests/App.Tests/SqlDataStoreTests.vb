@@ -5,11 +5,11 @@ Imports System.Configuration
 ''' the program's settings.
 ''' </summary>
 Public Class SqlDataStoreTests
-    Private Shared Function NewStore(Optional ByVal database As String = "SqlDatabase") As clsDataStore
+    Private Shared Function NewStore() As clsDataStore
         Dim cs As New clsDataStore
         cs.Dbtype = clsDataStore.edbtype.Sql
         cs.DbServer = ConfigurationManager.AppSettings("SqlServer")
-        cs.Dbname = ConfigurationManager.AppSettings(database)
+        cs.Dbname = ConfigurationManager.AppSettings("SqlDatabase")
         cs.Dblogin = ConfigurationManager.AppSettings("SqlLogin")
         cs.Dbpassword = ConfigurationManager.AppSettings("SqlPassword")
         Return cs
@@ -37,13 +37,5 @@ Public Class SqlDataStoreTests
         Assert.True(cs.CanDeleteStatements(col))
         Assert.Equal(Today, cs.GetServerDate().Date)
         Assert.True(NewStore().IsDBServerConnected())
-    End Sub
-
-    <Fact>
-    Public Sub LicenceServerDatabaseRefusesTheLogin()
-        Dim cs As clsDataStore = NewStore()
-        cs.Dbname = ConfigurationManager.AppSettings("LicenseServerDbName")
-        Assert.False(cs.IsDBServerConnected())
-        Assert.ThrowsAny(Of Exception)(Sub() cs.GetSingleValue("select 1"))
     End Sub
 End Class

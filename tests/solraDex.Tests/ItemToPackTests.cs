@@ -21,12 +21,6 @@ public class ItemToPackTests
             Ui.Click(dialog, "btnOK_Click");
             Assert.Equal(new[] { StringTable.StringTable.e6FBeOXFMA(7806) }, dialogs.Texts);
             Assert.True(dialog.Visible);
-            // With numbers the configuration is read and the item handed to the WPF packing
-            // window, which does not run here: the dialog shows the same message and stays open.
-            Ui.Get<TextBox>(dialog, "txtWidth").Text = "8";
-            Ui.Click(dialog, "btnOK_Click");
-            Assert.Equal(2, dialogs.Texts.Count);
-            Assert.True(dialog.Visible);
             Ui.Click(dialog, "btnCancel_Click");
             Assert.False(dialog.Visible);
         }

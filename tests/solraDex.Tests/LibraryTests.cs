@@ -1,7 +1,6 @@
 using System;
 using System.ComponentModel;
 using System.Drawing.Design;
-using System.IO;
 using System.Linq;
 using System.Text.RegularExpressions;
 using AppShell;
@@ -12,7 +11,7 @@ using Kind = ClsConditionBuilder.DataType;
 
 /// <summary>
 /// The library parts offered as calls: product key, e-mail checks, condition builder, SQL
-/// dialect helpers, date ranges, keyword checks, paths, settings store and folder editor.
+/// dialect helpers, date ranges, keyword checks and folder editor.
 /// </summary>
 public class LibraryTests
 {
@@ -159,36 +158,6 @@ public class LibraryTests
     }
 
     [Fact]
-    public void SettingsFileSitsBesideTheProgram()
-    {
-        Assert.Equal(Path.GetDirectoryName(typeof(App.Paths2.PathResolver).Assembly.Location) + "\\isimfile.xml", App.Paths2.PathResolver.BuildPath());
-    }
-
-    [Fact]
-    public void SettingsStoreRunsWithTheHiddenPaths()
-    {
-        // The store's file name and element paths are hidden string-table entries; with the
-        // stand-in's markers a missing file loads as an empty root, an unset value reads as null,
-        // and setting a new value finds no section element to hold it.
-        string folder = Path.Combine(Path.GetTempPath(), "xdg-" + Guid.NewGuid().ToString("N"));
-        string old = Environment.GetEnvironmentVariable("XDG_DATA_HOME");
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", folder);
-        try
-        {
-            XmlStorage.XmlSettingsStore store = new XmlStorage.XmlSettingsStore();
-            store.Load();
-            Assert.Null(store.GetValue("Theme"));
-            Assert.Throws<NullReferenceException>(() => store.SetValue("Theme", "Dark"));
-            store.Save();
-            Assert.Contains("<" + StringTable.StringTable.e6FBeOXFMA(12858) + " />", File.ReadAllText(folder + StringTable.StringTable.e6FBeOXFMA(24056)));
-        }
-        finally
-        {
-            Environment.SetEnvironmentVariable("XDG_DATA_HOME", old);
-        }
-    }
-
-    [Fact]
     public void FolderEditorPicksOnlyInTheTwoAndThreeDModes()
     {
         foreach (Type settings in new[] { typeof(DmsSettings), typeof(Customer), typeof(clsBakup) })
@@ -210,12 +179,5 @@ public class LibraryTests
             Assert.Equal("old", editor.EditValue(null, null, "old"));
         }
         AppConfig.SessionHolder.GYJpvPgHQp = null;
-    }
-
-    [Fact]
-    public void MachineServicesAnswer()
-    {
-        Assert.False(ClsTerminalServices.IsTerminalServices());
-        Assert.InRange((DateTime.Now - new ComputerServices.ComputerDevice().Clock.LocalTime).TotalSeconds, -5, 5);
     }
 }

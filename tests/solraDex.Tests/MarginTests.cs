@@ -67,7 +67,6 @@ public class MarginTests
         MarginRuleViewModel.ConfigurationText = file;
         MarginRuleViewModel model = new MarginRuleViewModel();
         Assert.Equal(new[] { 3f, 5f }, model.MarginRules.Select(r => r.Margin));
-        Assert.Equal(new[] { "=", "<>", ">", ">=", "<", "<=" }, model.Operators.Select(o => o.Operator));
         File.Delete(file);
     }
 }

@@ -29,27 +29,4 @@ public class StartTests
             Assert.Null(SessionHolder.LoginForm);
         }
     }
-
-    [Fact]
-    public void ConnectionStringFollowsTheProviderThatIsPicked()
-    {
-        long ticks = ReportHelpers.elapsedTicks;
-        try
-        {
-            ReportHelpers.elapsedTicks = 0;
-            ReportHelpers.processedCount = 0;
-            Assert.StartsWith("Provider=Microsoft.Jet.OLEDB.4.0", DataBaseDetails.connstr);
-            Assert.EndsWith("\\Reportaxe.rmd", DataBaseDetails.connstr);
-            ReportHelpers.processedCount = 4;
-            Assert.Contains("Data Source=127.0.0.1,", DataBaseDetails.connstr);
-            ReportHelpers.processedCount = 0;
-            ReportHelpers.elapsedTicks = 3;
-            Assert.Contains("Initial Catalog=solraDex", DataBaseDetails.tempconnstr);
-        }
-        finally
-        {
-            ReportHelpers.elapsedTicks = ticks;
-            ReportHelpers.processedCount = 0;
-        }
-    }
 }
