@@ -203,8 +203,8 @@ public class ClsConditionBuilder
 
 			if (queryString.ToString() != "") {
 				if (!string.IsNullOrEmpty(BaseQuery)) {
-					if (Strings.InStr(BaseQuery, "where", CompareMethod.Binary) > 0) {
-						return BaseQuery + Strings.Trim(queryString.ToString());
+					if (Strings.InStr(BaseQuery, "where", CompareMethod.Text) > 0) {
+						return BaseQuery + " " + Strings.Trim(queryString.ToString());
 					} else {
 						return BaseQuery + " WHERE " + Strings.Mid(Strings.Trim(queryString.ToString()), 4);
 					}
@@ -343,7 +343,7 @@ public class ClsConditionBuilder
 						case DataType.BooleanType:
 							break;
 						case DataType.TimeType:
-							SQLString = Text(2330) + dtchar + Strings.Format(value1, "HH:mm:ss") + dtchar;
+							SQLString = Text(2330) + dtchar + Strings.Format(Conversions.ToDate(value1), "HH:mm:ss") + dtchar;
 							break;
 					}
 					break;

@@ -7,8 +7,8 @@ public class ClsValidation
 {
 
 	/// <summary>
-	/// Splitting on "@" removes every "@", so the pieces never contain one. That means the inner
-	/// Split always gives one part and the check below always fails. An empty string returns false.
+	/// The address is split once at its first "@"; it needs a "." and a domain with a dot after
+	/// the "@". An empty string returns false.
 	/// </summary>
 	public static bool IsValidEmail(string email)
 	{
@@ -32,8 +32,8 @@ public class ClsValidation
 						// not rejected.
 						if (Regex.Matches(split[i], "@").Count == 0 & split[i] != "")
 						{
-							string[] strsplitString = split[i].Split("@".ToCharArray(), 2);
-							if (!(strsplitString.Length == 2 & ( Strings.InStr(Strings.Trim(split[i]), ".", 0) > 0)))
+							string[] strsplitString = email.Split("@".ToCharArray(), 2);
+							if (!(strsplitString.Length == 2 & ( Strings.InStr(Strings.Trim(email), ".", 0) > 0)))
 							{
 								blnRetVal = false;
 								break;
@@ -56,8 +56,7 @@ public class ClsValidation
 		}
 	}
 	/// <summary>
-	/// With n "@" signs it needs at least n-1 matches of ".". In a regex "." matches any character
-	/// except a newline, so this counts characters rather than dots.
+	/// With n "@" signs it needs at least n-1 dots.
 	/// </summary>
 	public static object IsVaildEmailSeperator(string email)
 	{
@@ -70,7 +69,7 @@ public class ClsValidation
 			{
 				int intPoint = intWS - 1;
 
-				if (Regex.Matches(email, ".").Count < intPoint)
+				if (Regex.Matches(email, "\\.").Count < intPoint)
 				{
 					blnRetVal = false;
 				}

@@ -47,11 +47,13 @@ public class clsPKey
         tmp = PKey.Substring(18, 3) + PKey.Substring(34, 5) + PKey.Substring(0, 5) + PKey.Substring(28, 5) + PKey.Substring(12, 5) + PKey.Substring(22, 5) + PKey.Substring(6, 5);
         Serial = "";
         long i = 0;
-        // Reads three digits at a time and turns each back into a character. A prefixed code such
-        // as "165" goes back as 165, not 65.
+        // Reads three digits at a time and turns each back into a character. getPKey widened the
+        // printable codes 32 to 99 to 132..199, and codes from 100 ("d") stay as they are, so a
+        // group above 127 loses its leading 1: "165" goes back as 65 ("A").
         for (i = 0; i <= tmp.Length - 1; i += 3)
         {
-            Serial = ((string)Serial + Strings.Chr(Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(tmp.Substring(Convert.ToInt32(i), 3))));
+            int code = Microsoft.VisualBasic.CompilerServices.Conversions.ToInteger(tmp.Substring(Convert.ToInt32(i), 3));
+            Serial = ((string)Serial + Strings.Chr(code > 127 ? code - 100 : code));
         }
         return Serial;
     }

@@ -22,19 +22,20 @@ public class LibraryTests
         string key = (string)keys.getPKey("defghijklmnop");
         Assert.Equal("21031-09110-10610-100-71081-04105-10110", key);
         Assert.Equal("defghijklmn", keys.GetHDDNo(key));
-        // Two-digit codes get a leading 1 and come back as another character.
-        Assert.Equal(((char)165).ToString(), ((string)keys.GetHDDNo((string)keys.getPKey("ABCDEFGHIJK"))).Substring(0, 1));
+        Assert.Equal("WD-WCC4N123", keys.GetHDDNo((string)keys.getPKey("WD-WCC4N1234567")));
         Assert.Throws<ArgumentOutOfRangeException>(() => keys.getPKey("ABCDEFGHIJ"));
     }
 
     [Fact]
-    public void EmailChecksAsWritten()
+    public void EmailChecksNeedAnAtAndADottedDomainAndADotPerExtraAddress()
     {
-        Assert.False(ClsValidation.IsValidEmail("someone@example.com"));
+        Assert.True(ClsValidation.IsValidEmail("someone@example.com"));
+        Assert.True(ClsValidation.IsValidEmail("ayse.yilmaz@firma.com.tr"));
         Assert.False(ClsValidation.IsValidEmail("someone.example.com"));
+        Assert.False(ClsValidation.IsValidEmail("someone@example"));
         Assert.False(ClsValidation.IsValidEmail(""));
         Assert.Equal(true, ClsValidation.IsVaildEmailSeperator("a@b.com;c@d.com"));
-        Assert.Equal(true, ClsValidation.IsVaildEmailSeperator("@@"));
+        Assert.Equal(false, ClsValidation.IsVaildEmailSeperator("x@y@z"));
         Assert.Equal(true, ClsValidation.IsVaildEmailSeperator("plain"));
     }
 
@@ -56,9 +57,12 @@ public class LibraryTests
         Assert.StartsWith("select * from t WHERE ", query);
         Assert.Matches(new Regex(@"WHERE +a.*5 AND b.*1\.5 AND 2$"), query);
 
-        builder = new ClsConditionBuilder { BaseQuery = "select * from t where x = 1" };
-        builder.Add("a", Cond.Equals, Kind.StringType, "it's");
-        Assert.Matches(new Regex(@"^select \* from t where x = 1AND a.*it''s"), builder.GetQuery());
+        foreach (string baseQuery in new[] { "select * from t where id > 0", "SELECT * FROM t WHERE id > 0" })
+        {
+            builder = new ClsConditionBuilder { BaseQuery = baseQuery };
+            builder.Add("a", Cond.Equals, Kind.StringType, "it's");
+            Assert.Matches(new Regex(@"^" + Regex.Escape(baseQuery) + " AND a[^W]*it''s"), builder.GetQuery());
+        }
         Assert.Equal("q", new ClsConditionBuilder { BaseQuery = "q" }.GetQuery());
     }
 
@@ -70,7 +74,7 @@ public class LibraryTests
         {
             Assert.Contains("42.5", Fragment(op, Kind.NumericType, 42.5));
             Assert.Contains("02-29-2024", Fragment(op, Kind.DateType, day));
-            Assert.Contains("13:05:07", Fragment(op, Kind.TimeType, day));
+            Assert.Contains("13:05:07", Fragment(op, Kind.TimeType, "13:05:07"));
         }
         foreach (Cond op in new[] { Cond.Between, Cond.NotBetween })
         {

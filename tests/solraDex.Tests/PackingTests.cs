@@ -42,6 +42,7 @@ public class PackingTests
         Assert.True(boxes[0].IsMultiDepth);
         Assert.False(boxes[3].IsMultiDepth);
         Assert.Equal(new[] { 15f, 15f, 15f, 20f, 30f, 30f }, boxes.Select(b => b.FlapSize));
+        Assert.Equal(new[] { 20f, 20f, 20f, 0f, 9f, 9f }, boxes.Select(b => b.GetMultiLength()));
         Assert.Equal(40f, boxes[0].XLength);
         Assert.Equal(30f, boxes[0].ZDepth);
     }

@@ -191,7 +191,7 @@ namespace CuboidPacking
                             {
                                 cuboid.MultiDepthBox = multiDepthIndex;
                                 cuboid.IsMultiDepth = true;
-                                if (i == 0)
+                                if (multiLength == 0f)
                                 {
                                     // The multi length is taken from the first height in the group
                                     // and kept for the rest of that line.

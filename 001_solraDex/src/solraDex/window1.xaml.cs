@@ -47,7 +47,12 @@ namespace solraDex
             item.YHeight = height + 2 * fragilePadding;
             packer.PackCuboid(item);
             Results.Items.Clear();
-            foreach (var pack in packer.GetSingleItemPacks().Concat(packer.GetCandidateCombinations()))
+            // Each box of a single-item pack is an alternative of its own; a combination is one line.
+            foreach (var box in packer.GetSingleItemPacks().SelectMany(p => p.Value))
+            {
+                Results.Items.Add(box.ToSizeString());
+            }
+            foreach (var pack in packer.GetCandidateCombinations())
             {
                 Results.Items.Add(string.Join(" + ", pack.Value.Select(c => c.ToSizeString())));
             }
