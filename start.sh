@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 dotnet build 001_solraDex/src/solraDex.csproj -c Release
 dotnet build stubs/SqlServerStandIn/SqlServerStandIn.csproj -c Release
 out=001_solraDex/src/bin/Release/net48
-mono stubs/SqlServerStandIn/bin/Release/net48/SqlServerStandIn.exe 14330 "$out/Data/solraDex.db" "$out/Data/schema.sql" LicenseServer &
+mono stubs/SqlServerStandIn/bin/Release/net48/SqlServerStandIn.exe 14330 "$out/Data/solraDex.db" "$out/Data/schema.sql" solraDex &
 standin=$!
 trap 'kill $standin' EXIT
 sleep 1

@@ -6,7 +6,7 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build solraDex.slnx
 db=$(mktemp -d)/solraDex.db
-mono stubs/SqlServerStandIn/bin/Debug/net48/SqlServerStandIn.exe 14330 "$db" 001_solraDex/src/Data/schema.sql LicenseServer &
+mono stubs/SqlServerStandIn/bin/Debug/net48/SqlServerStandIn.exe 14330 "$db" 001_solraDex/src/Data/schema.sql solraDex &
 standin=$!
 trap 'kill $standin; rm -rf "$(dirname "$db")"' EXIT
 sleep 1

@@ -3,9 +3,10 @@
 // (pre-login answered without encryption, login, SQL batches, begin/commit/rollback transaction
 // requests, attention) and runs each batch on SQLite in the database file it is given, built from
 // the schema file when missing. Only the SQL Server forms the program's own statements use are
-// mapped to SQLite. Every login to the refused database (the licence server's) is refused.
+// mapped to SQLite. It serves only the one database it is started for: every login that names
+// another database, or none, is refused, so the licence server's database always refuses.
 // Written from the protocol's public documentation (MS-TDS) and its callers.
-//   usage: mono SqlServerStandIn.exe PORT DATABASE-FILE SCHEMA-FILE REFUSED-DATABASE
+//   usage: mono SqlServerStandIn.exe PORT DATABASE-FILE SCHEMA-FILE DATABASE-NAME
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -22,9 +23,9 @@ internal static class Program
 {
     private static int Main(string[] args)
     {
-        if (args.Length < 3)
+        if (args.Length < 4)
         {
-            Console.Error.WriteLine("usage: SqlServerStandIn PORT DATABASE-FILE SCHEMA-FILE [REFUSED-DATABASE]");
+            Console.Error.WriteLine("usage: SqlServerStandIn PORT DATABASE-FILE SCHEMA-FILE DATABASE-NAME");
             return 2;
         }
         string database = args[1];
@@ -42,7 +43,7 @@ internal static class Program
         while (true)
         {
             TcpClient client = listener.AcceptTcpClient();
-            Session session = new Session(client, database, args.Length > 3 ? args[3] : "");
+            Session session = new Session(client, database, args[3]);
             new Thread(session.Run) { IsBackground = true }.Start();
         }
     }
@@ -55,17 +56,17 @@ internal sealed class Session
     private readonly TcpClient client;
     private readonly NetworkStream stream;
     private readonly string database;
-    private readonly string refused;
+    private readonly string served;
     private SqliteConnection conn;
     private bool inTransaction;
     private long transactionId;
 
-    public Session(TcpClient client, string database, string refused)
+    public Session(TcpClient client, string database, string served)
     {
         this.client = client;
         stream = client.GetStream();
         this.database = database;
-        this.refused = refused;
+        this.served = served;
     }
 
     public static SqliteConnection Open(string file)
@@ -188,14 +189,14 @@ internal sealed class Session
     private bool Login(byte[] p)
     {
         string db = LoginString(p, 68);
-        if (db.Length > 0 && string.Equals(db, refused, StringComparison.OrdinalIgnoreCase))
+        if (!string.Equals(db, served, StringComparison.OrdinalIgnoreCase))
         {
             Send(Error("Login to database '" + db + "' refused: this server does not hold it.", 14, 18456), Done(0x02, 0));
             return false;
         }
         conn = Open(database);
         Token env = new Token(0xE3);
-        env.Byte(1); env.BVarChar(db.Length > 0 ? db : "master"); env.BVarChar("master");
+        env.Byte(1); env.BVarChar(db); env.BVarChar("master");
         Token collation = new Token(0xE3);
         collation.Byte(7); collation.Byte(5); collation.Bytes(new byte[] { 0x09, 0x04, 0xD0, 0x00, 0x34 }); collation.Byte(0);
         Token ack = new Token(0xAD);

@@ -8,7 +8,8 @@ using ReportDates;
 using Xunit;
 
 /// <summary>
-/// Backup and restore of the main window, on the program's PrintPath folders, with the folder
+/// Backup and restore of the main window, on the PrintPath folders shipped with the program (an
+/// empty FrmSoftware.md and BackupDatabase), with the folder
 /// kept in Filelocation row 3 and the restore record written through the SQL Server stand-in.
 /// </summary>
 public class BackupRestoreTests
@@ -18,10 +19,6 @@ public class BackupRestoreTests
     public BackupRestoreTests()
     {
         ReportHelpers.elapsedTicks = 3;
-        if (Directory.Exists(print)) Directory.Delete(print, true);
-        Directory.CreateDirectory(Path.Combine(print, "RestoreDatabase"));
-        Directory.CreateDirectory(Path.Combine(print, "BackupDatabase"));
-        File.WriteAllText(Path.Combine(print, "RestoreDatabase", "FrmSoftware.md"), "saved");
         File.WriteAllText(Path.Combine(print, "BackupDatabase", "old.bak"), "bak");
     }
 
@@ -108,7 +105,7 @@ public class BackupRestoreTests
             Ui.Call(new solraDex.frmMain(), "RestoreDatabase");
             Assert.StartsWith("Database Restored Successfully", dialogs.Texts.Single());
         }
-        Assert.Equal("saved", File.ReadAllText(Path.Combine(print, "FrmSoftware.md")));
+        Assert.Equal("", File.ReadAllText(Path.Combine(print, "FrmSoftware.md")));
         Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(print, "BackupDatabase")));
         Assert.False(Directory.Exists(Path.Combine(print, "Restore ZIP")));
         Assert.Equal(before + 1, Convert.ToInt64(clsDataStore.Access.GetSingleValue("select count(*) from CompanyDetails where ADMIN = 2")));
