@@ -9,8 +9,8 @@ using Xunit;
 
 /// <summary>
 /// Backup and restore of the main window, on the PrintPath folders shipped with the program (an
-/// empty FrmSoftware.md and BackupDatabase), with the folder
-/// kept in Filelocation row 3 and the restore record written through the SQL Server stand-in.
+/// empty FrmSoftware.md and BackupDatabase), with the folder kept in Filelocation row 3 and the
+/// restore record written through the SQL Server stand-in.
 /// </summary>
 public class BackupRestoreTests
 {
