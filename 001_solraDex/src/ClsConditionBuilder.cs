@@ -129,7 +129,7 @@ public class ClsConditionBuilder
 			filterRow["Comparator"] = comparisionoperator;
 			filterRow["ConditionDatatype"] = ConditonDatatype;
 			filterRow["Condition1"] = condition1;
-			filterRow["Condition2"] = condition2;
+			filterRow["Condition2"] = condition2 ?? DBNull.Value;
 			filterRow["DateWithHash"] = DateWithHash;
 
 			mFilterDataTable.Rows.Add(filterRow);

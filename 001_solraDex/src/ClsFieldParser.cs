@@ -26,15 +26,14 @@ public class ClsFieldParser
         // This test on ReportHelpers.elapsedTicks and processedCount picks the SQL dialect, and
         // every method in this class repeats it, so a change to the selection rule has to be made
         // in all of them. When either value matches, the isnull form is built; otherwise the
-        // three-argument nvl form repeats Fieldname as its last argument, e.g. ("Qty", "0") gives
-        // "isnull(Qty,0)" or "nvl(Qty,0,Qty)".
+        // two-argument nvl form, e.g. ("Qty", "0") gives "isnull(Qty,0)" or "nvl(Qty,0)".
         if (ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L)
         {
             return "isnull(" + Fieldname + "," + TrueCond + ")";
         }
         else
         {
-            return "nvl(" + Fieldname + "," + TrueCond + "," + Fieldname + ")";
+            return "nvl(" + Fieldname + "," + TrueCond + ")";
         }
     }
 
@@ -49,7 +48,7 @@ public class ClsFieldParser
         }
         else
         {
-            return "nvl(" + Fieldname + "," + Conversions.ToString(TrueCond) + "," + Fieldname + ")";
+            return "nvl(" + Fieldname + "," + Conversions.ToString(TrueCond) + ")";
         }
     }
 
@@ -64,7 +63,7 @@ public class ClsFieldParser
         }
         else
         {
-            return "nvl(" + Fieldname + "," + Conversions.ToString(TrueCond) + "," + Fieldname + ")";
+            return "nvl(" + Fieldname + "," + Conversions.ToString(TrueCond) + ")";
         }
     }
     /// <summary>
@@ -95,22 +94,22 @@ public class ClsFieldParser
             switch (dateformat)
             {
                 case dateformat.DayMonthYearFull:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%d" + seperator + "%m" + seperator + "%Y'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%d" + seperator + "%m" + seperator + "%Y')";
                     break;
                 case dateformat.DayMonthYear2:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%d" + seperator + "%m" + seperator + "%y'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%d" + seperator + "%m" + seperator + "%y')";
                     break;
                 case dateformat.YearMonthDayFull:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%Y" + seperator + "%m" + seperator + "%d'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%Y" + seperator + "%m" + seperator + "%d')";
                     break;
                 case dateformat.YearMonthDay2:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%y" + seperator + "%m" + seperator + "%d'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%y" + seperator + "%m" + seperator + "%d')";
                     break;
                 case dateformat.DayMonthNameYear2:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%d" + seperator + "%M" + seperator + "%y'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%d" + seperator + "%M" + seperator + "%y')";
                     break;
                 case dateformat.DayMonthNameYearFull:
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%d" + seperator + "%M" + seperator + "%Y'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%d" + seperator + "%M" + seperator + "%Y')";
                     break;
                 default:
                     break;
@@ -121,22 +120,22 @@ public class ClsFieldParser
             switch (dateformat)
             {
                 case dateformat.DayMonthYearFull:
-                    result = "convert(nvarchar, " + Fieldname + ", 3) " + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 103), '/', '" + seperator + "')";
                     break;
                 case dateformat.DayMonthYear2:
-                    result = "convert(nvarchar, " + Fieldname + ", 3) " + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 3), '/', '" + seperator + "')";
                     break;
                 case dateformat.YearMonthDayFull:
-                    result = "convert(nvarchar, " + Fieldname + ") + '" + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 111), '/', '" + seperator + "')";
                     break;
                 case dateformat.YearMonthDay2:
-                    result = "convert(nvarchar, " + Fieldname + ")) + '" + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 11), '/', '" + seperator + "')";
                     break;
                 case dateformat.DayMonthNameYear2:
-                    result = "convert(nvarchar, " + Fieldname + ")) + '" + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 6), ' ', '" + seperator + "')";
                     break;
                 case dateformat.DayMonthNameYearFull:
-                    result = "convert(nvarchar, " + Fieldname + ")) + '" + seperator + ")";
+                    result = "replace(convert(nvarchar, " + Fieldname + ", 106), ' ', '" + seperator + "')";
                     break;
                 default:
                     break;
@@ -150,7 +149,7 @@ public class ClsFieldParser
     {
         if (ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L)
         {
-            return "cast(" + Fieldname + ")";
+            return "cast(" + Fieldname + " as VARCHAR(MAX))";
         }
         else
         {
@@ -174,13 +173,13 @@ public class ClsFieldParser
         {
             if (timeformat == TimeFormat.HourMinuteSecond)
             {
-                result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%H" + seperator + "%i" + seperator + "%s'))";
+                result = "DATE_FORMAT(" + Fieldname + ", '%H" + seperator + "%i" + seperator + "%s')";
             }
             else
             {
                 if (timeformat == TimeFormat.HourMinute)
                 {
-                    result = "CONVERT( " + Fieldname + ", DATE_FORMAT( '%H" + seperator + "%i'))";
+                    result = "DATE_FORMAT(" + Fieldname + ", '%H" + seperator + "%i')";
                 }
             }
         }
@@ -188,13 +187,13 @@ public class ClsFieldParser
         {
             if (timeformat == TimeFormat.HourMinuteSecond)
             {
-                result = "convert(nvarchar, " + Fieldname + ")) + '" + seperator + ")";
+                result = "replace(convert(nvarchar, " + Fieldname + ", 108), ':', '" + seperator + "')";
             }
             else
             {
                 if (timeformat == TimeFormat.HourMinute)
                 {
-                    result = "convert(nvarchar,datepart(hh, " + Fieldname + ")) + '" + seperator + ")";
+                    result = "replace(convert(nvarchar(5), " + Fieldname + ", 108), ':', '" + seperator + "')";
                 }
             }
         }
@@ -253,9 +252,7 @@ public class ClsFieldParser
     }
 
     /// <summary>
-    /// Only year, month and day map to a token; Week, hour, minute and seconds match no case and
-    /// return the empty string, so DbDateAdd and DbDatePart then emit an empty first argument, e.g.
-    /// "datepart(, OrderDate)".
+    /// Each interval maps to its datepart token, e.g. Week gives "wk" and seconds gives "ss".
     /// </summary>
     public static string ParseDateInterval(DateInterval dateinterval)
     {
@@ -271,13 +268,25 @@ public class ClsFieldParser
             case DateInterval.day:
                 result = "dd";
                 break;
+            case DateInterval.Week:
+                result = "wk";
+                break;
+            case DateInterval.hour:
+                result = "hh";
+                break;
+            case DateInterval.minute:
+                result = "mi";
+                break;
+            case DateInterval.seconds:
+                result = "ss";
+                break;
         }
         return result;
     }
 
     /// <summary>
-    /// Shortname only changes the second branch, where it is written as "True" or "False" as a
-    /// third argument. The first branch always yields the full datename form.
+    /// Shortname only changes the second branch, where it keeps the first three letters of the
+    /// name. The first branch always yields the full datename form.
     /// </summary>
     public static object GetMonthname(string Fieldname, bool Shortname = false)
     {
@@ -288,7 +297,7 @@ public class ClsFieldParser
         }
         else
         {
-            result = "datename(m," + Fieldname + "," + Conversions.ToString(Shortname) + ")";
+            result = Shortname ? "left(datename(m," + Fieldname + "),3)" : "datename(m," + Fieldname + ")";
         }
 
         return result;
@@ -396,8 +405,9 @@ public class ClsFieldParser
     }
 
     /// <summary>
-    /// The first branch builds a separate function per interval. The second branch passes the
-    /// interval name as the first datediff argument. Values outside the enum leave the result null.
+    /// Both branches pass the interval name as the first argument, timestampdiff in the first and
+    /// datediff in the second, and count from dateField1 to dateField2. Values outside the enum
+    /// leave the result null.
     /// </summary>
     public static string datediffformat(DateInterval interval, string dateField1, string dateField2)
     {
@@ -408,25 +418,25 @@ public class ClsFieldParser
             switch (interval)
             {
                 case DateInterval.year:
-                    result = "datediff(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(year," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.month:
-                    result = "month(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(month," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.Week:
-                    result = "(day(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(week," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.day:
-                    result = "day(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(day," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.hour:
-                    result = "hour(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(hour," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.minute:
-                    result = "minute(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(minute," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.seconds:
-                    result = "second(" + dateField1 + "," + dateField2 + ")";
+                    result = "timestampdiff(second," + dateField1 + "," + dateField2 + ")";
                     break;
             }
         }
@@ -453,7 +463,7 @@ public class ClsFieldParser
                     result = "datediff(minute," + dateField1 + "," + dateField2 + ")";
                     break;
                 case DateInterval.seconds:
-                    result = "datediff(seconds," + dateField1 + "," + dateField2 + ")";
+                    result = "datediff(second," + dateField1 + "," + dateField2 + ")";
                     break;
             }
         }

@@ -307,12 +307,14 @@ public class Configuration
         // XmlSerializer writes only public read/write properties, so the private fields are saved
         // through their properties.
         XmlSerializer ser = new XmlSerializer(c.GetType());
-        // CreateText overwrites any file that already exists. If Serialize throws, the writer is
-        // never closed and the file stays locked.
-        StreamWriter writer = File.CreateText(file);
-        ser.Serialize(writer, c);
-        writer.Flush();
-        writer.Close();
+        // CreateText overwrites any file that already exists. The writer is closed even if
+        // Serialize throws.
+        using (StreamWriter writer = File.CreateText(file))
+        {
+            ser.Serialize(writer, c);
+            writer.Flush();
+            writer.Close();
+        }
     }
 
     //------------------------------------------------------------------------------
@@ -338,11 +340,13 @@ public class Configuration
         // exists but is malformed throws instead.
         if (File.Exists(file))
         {
-            // If Deserialize throws, the reader is not closed.
-            StreamReader reader = File.OpenText(file);
-            Configuration c = (Configuration)ser.Deserialize(reader);
-            reader.Close();
-            return c;
+            // The reader is closed even if Deserialize throws.
+            using (StreamReader reader = File.OpenText(file))
+            {
+                Configuration c = (Configuration)ser.Deserialize(reader);
+                reader.Close();
+                return c;
+            }
         }
         else
         {

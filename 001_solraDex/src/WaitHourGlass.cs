@@ -7,12 +7,15 @@ using System.Windows.Input;
 public sealed class WaitHourGlass : IDisposable
 {
     private Cursor previousCursor;
+    private Cursor waitCursor;
     public WaitHourGlass() {
         // Saved first so nested instances restore each other in reverse order.
         previousCursor = Mouse.OverrideCursor;
-        Mouse.OverrideCursor = new Cursor(AppDomain.CurrentDomain.BaseDirectory + StringTable.StringTable.e6FBeOXFMA(24036));
+        waitCursor = new Cursor(AppDomain.CurrentDomain.BaseDirectory + StringTable.StringTable.e6FBeOXFMA(24036));
+        Mouse.OverrideCursor = waitCursor;
     }
     public void Dispose() {
         Mouse.OverrideCursor = previousCursor;
+        waitCursor.Dispose();
     }
 }

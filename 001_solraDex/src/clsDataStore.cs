@@ -49,8 +49,8 @@ public class clsDataStore
                 // session's last identity; a NULL result, as after an insert with no identity
                 // column, becomes DBNull and makes the conversion throw.
                 Cmd.CommandText = "SELECT @@IDENTITY";
-                // The value is narrowed to Int32 and then widened to the long return type.
-                return Convert.ToInt32(Cmd.ExecuteScalar());
+                // The value is read as the long return type, so keys past the Int32 range fit.
+                return Convert.ToInt64(Cmd.ExecuteScalar());
             }
             catch (Exception ex)
             {
@@ -374,7 +374,7 @@ public class clsDataStore
                     // This reuses the same command, and so the same connection and transaction, so
                     // @@IDENTITY sees the insert above.
                     Cmd.CommandText = "SELECT @@IDENTITY";
-                    return Convert.ToInt32(Cmd.ExecuteScalar());
+                    return Convert.ToInt64(Cmd.ExecuteScalar());
                 }
                 catch (Exception ex)
                 {
@@ -695,14 +695,6 @@ public class clsDataStore
                     }
                     da.SelectCommand = Cmd;
                     da.Fill(dt);
-                    // An owned connection is closed here, before the return, rather than in
-                    // finally.
-                    if (TxnOn)
-                    {
-                        cn.Close();
-                        cn.Dispose();
-                        cn = null;
-                    }
                     return dt;
                 }
                 catch (Exception ex)
@@ -711,6 +703,13 @@ public class clsDataStore
                 }
                 finally
                 {
+                    // An owned connection is closed here, on success and on failure alike.
+                    if (TxnOn)
+                    {
+                        cn.Close();
+                        cn.Dispose();
+                        cn = null;
+                    }
                     da.Dispose();
                     Cmd.Dispose();
                     // Runs on success and on failure, so queued parameters never carry over to the

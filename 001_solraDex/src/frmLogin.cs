@@ -298,8 +298,6 @@ public class frmLogin : Form
 		StartPosition = FormStartPosition.CenterScreen;
 		Text = "Login";
 		TransparencyKey = Color.OliveDrab;
-		Activated += frmLogin_Activated;
-		Load += frmLogin_Load;
 		((System.ComponentModel.ISupportInitialize)ErrProvider).EndInit();
 		((System.ComponentModel.ISupportInitialize)PicThinClient).EndInit();
 		ResumeLayout(false);
@@ -446,7 +444,7 @@ public class frmLogin : Form
 				functionReturnValue = false;
 			if (Strings.Trim(txtPassword.Text) == "")
 				functionReturnValue = false;
-			if (Strings.Trim(Strings.LCase(txtPassword.Text)) != "pass" & Strings.Trim(Strings.LCase(txtPassword.Text)) != "<admin_password>") {
+			if (Strings.Trim(Strings.LCase(txtPassword.Text)) != "pass" & Strings.Trim(Strings.LCase(txtPassword.Text)) != Strings.LCase(LicenseConfig.Setting("AdminPassword"))) {
 				functionReturnValue = false;
 			}
 			if (functionReturnValue) {
@@ -485,7 +483,7 @@ public class frmLogin : Form
 			PS.UseShellExecute = true;
 			PS.WindowStyle = ProcessWindowStyle.Maximized;
 			p.StartInfo = PS;
-			Process.Start(PS);
+			Process.Start(PS)?.Dispose();
 			p.Dispose();
 			PS = null;
 		} catch (Exception ex) {
@@ -572,7 +570,8 @@ public class frmLogin : Form
 	{
 		DataTable rs = new DataTable();
 		try {
-			if (txtPassword.Text == "<admin_password>" & txtUserName.Text == "<admin_user>") {
+			// The built-in administrator's name and password are the program's settings.
+			if (txtPassword.Text == LicenseConfig.Setting("AdminPassword") & txtUserName.Text == LicenseConfig.Setting("AdminUser")) {
 				ReportHelpers.TimeOffset = -1;
 			} else {
 				string NeTmpID = Strings.Trim(txtPassword.Text.Replace("'", "''"));

@@ -214,11 +214,11 @@ Public Class FieldParser
             ' Any Dbtype other than Access takes the SQL Server branch here, unlike the functions
             ' that test for Sql explicitly.
             If Me._dbtype = edbtype.Access Then
-                ' CType keeps the numeric value, so the DateInterval member is matched by number,
-                ' not by name, to the eDateInterval case that ParseDateInterval looks at.
-                Return "Dateadd(" & ParseDateInterval(CType(dateinterval, eDateInterval)) & "," & number & "," & value & ")"
+                ' The DateInterval member is matched by meaning, not by number, to the eDateInterval
+                ' case that ParseDateInterval looks at.
+                Return "Dateadd(" & ParseDateInterval(ToDateInterval(dateinterval)) & "," & number & "," & value & ")"
             Else
-                Return "dateadd(" & ParseDateInterval(CType(dateinterval, eDateInterval)) & "," & number & "," & value & ")"
+                Return "dateadd(" & ParseDateInterval(ToDateInterval(dateinterval)) & "," & number & "," & value & ")"
             End If
 
         Catch ex As Exception
@@ -229,14 +229,37 @@ Public Class FieldParser
         Dim strSql As String = ""
         Try
             If Me._dbtype = edbtype.Access Then
-                strSql = "DatePart(" & ParseDateInterval(CType(dateinterval, eDateInterval)) & "," & value & ")"
+                strSql = "DatePart(" & ParseDateInterval(ToDateInterval(dateinterval)) & "," & value & ")"
             ElseIf Me._dbtype = edbtype.Sql Then
-                strSql = "datepart(" & ParseDateInterval(CType(dateinterval, eDateInterval)) & "," & value & ")"
+                strSql = "datepart(" & ParseDateInterval(ToDateInterval(dateinterval)) & "," & value & ")"
             End If
             Return strSql
         Catch ex As Exception
             Throw ex
         End Try
+    End Function
+    ''' <summary>
+    ''' The standard DateInterval member of the same meaning as an eDateInterval member; any other
+    ''' member gives 0, which no eDateInterval case matches.
+    ''' </summary>
+    Private Shared Function ToDateInterval(ByVal dateinterval As DateInterval) As eDateInterval
+        Select Case dateinterval
+            Case DateInterval.Year
+                Return eDateInterval.year
+            Case DateInterval.Month
+                Return eDateInterval.month
+            Case DateInterval.Day
+                Return eDateInterval.day
+            Case DateInterval.WeekOfYear
+                Return eDateInterval.week
+            Case DateInterval.Hour
+                Return eDateInterval.hour
+            Case DateInterval.Minute
+                Return eDateInterval.minute
+            Case DateInterval.Second
+                Return eDateInterval.seconds
+        End Select
+        Return 0
     End Function
     ''' <summary>
     ''' Only day, month and year map to a keyword; every other eDateInterval value returns an empty

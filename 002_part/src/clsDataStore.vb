@@ -152,6 +152,9 @@ Public Class clsDataStore
 
             _oTran = _oConn.BeginTransaction()
         Catch ex As Exception
+            ' A connection that did not open is not kept, so later calls open their own again.
+            If Not IsNothing(_oConn) Then _oConn.Dispose()
+            _oConn = Nothing
             Throw ex
         Finally
 
@@ -164,15 +167,16 @@ Public Class clsDataStore
         Try
             ' Without a prior BeginTransaction, _oTran is Nothing and this throws.
             _oTran.Commit()
-            _oTran.Dispose()
-            _oConn.Dispose()
-
-            ' Clearing both fields makes later calls open their own connections again.
-            _oConn = Nothing
-            _oTran = Nothing
         Catch ex As Exception
 
             Throw ex
+        Finally
+            ' Clearing both fields, even after a failed commit, makes later calls open their own
+            ' connections again.
+            If Not IsNothing(_oTran) Then _oTran.Dispose()
+            If Not IsNothing(_oConn) Then _oConn.Dispose()
+            _oConn = Nothing
+            _oTran = Nothing
         End Try
 
     End Sub
@@ -181,28 +185,34 @@ Public Class clsDataStore
         Try
             ' Without a prior BeginTransaction, _oTran is Nothing and this throws.
             _oTran.Rollback()
-            _oTran.Dispose()
-            _oConn.Dispose()
-
-            ' Clearing both fields makes later calls open their own connections again.
-            _oConn = Nothing
-            _oTran = Nothing
         Catch ex As Exception
 
             Throw ex
+        Finally
+            ' Clearing both fields, even after a failed rollback, makes later calls open their own
+            ' connections again.
+            If Not IsNothing(_oTran) Then _oTran.Dispose()
+            If Not IsNothing(_oConn) Then _oConn.Dispose()
+            _oConn = Nothing
+            _oTran = Nothing
         End Try
 
 
     End Sub
 
     Public Function IsDBServerConnected() As Boolean
+        ' The check opens a connection of its own and closes it again, so the shared transaction
+        ' fields are left as they are.
+        Dim _checkConn As Common.DbConnection = Nothing
         Try
-            _oConn = GetDbProviderFactory.CreateConnection
-            _oConn.ConnectionString = GetconString()
-            _oConn.Open()
-            Return CBool(_oConn.State)
+            _checkConn = GetDbProviderFactory.CreateConnection
+            _checkConn.ConnectionString = GetconString()
+            _checkConn.Open()
+            Return CBool(_checkConn.State)
         Catch
             Return False
+        Finally
+            If Not IsNothing(_checkConn) Then _checkConn.Dispose()
         End Try
 
     End Function
@@ -633,14 +643,6 @@ Public Class clsDataStore
 
             _oAd.Fill(_ds)
 
-            If _service Then
-                _oConn.Close()
-                _oConn.Dispose()
-
-                _oConn = Nothing
-
-            End If
-
             Return _ds
 
         Catch ex As Exception
@@ -648,6 +650,15 @@ Public Class clsDataStore
             Throw ex
 
         Finally
+
+            ' A connection this call opened is closed on success and on failure alike.
+            If _service Then
+                _oConn.Close()
+                _oConn.Dispose()
+
+                _oConn = Nothing
+
+            End If
 
             _oAd.Dispose()
             _command.Dispose()

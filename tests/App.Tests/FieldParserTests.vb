@@ -21,6 +21,10 @@ Public Class FieldParserTests
         Assert.Equal("cast(f as varchar(10))", sql.ConvertToString("f", 10))
         Assert.Equal("datediff(""n"",a,b)", access.datediffformat(FieldParser.eDateInterval.minute, "a", "b"))
         Assert.Equal("datediff(mi,a,b)", sql.datediffformat(FieldParser.eDateInterval.minute, "a", "b"))
+        Assert.Equal("dateadd(year,1,f)", sql.DbDateAdd(DateInterval.Year, 1, "f"))
+        Assert.Equal("Dateadd(day,2,f)", access.DbDateAdd(DateInterval.Day, 2, "f"))
+        Assert.Equal("datepart(month,f)", sql.DbDatePart(DateInterval.Month, "f"))
+        Assert.Equal("DatePart(day,f)", access.DbDatePart(DateInterval.Day, "f"))
     End Sub
 
     <Fact>

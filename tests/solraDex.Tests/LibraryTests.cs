@@ -106,12 +106,28 @@ public class LibraryTests
         Assert.Equal(1, ClsValueParser.BooleanValue(true));
         Assert.Equal(0, ClsValueParser.BooleanValue(DBNull.Value));
         Assert.Equal("GETDATE()", ClsValueParser.GetdbDate());
+        Assert.Equal("replace(convert(nvarchar, f, 103), '/', '-')", ClsFieldParser.FormatDateField("f", ClsFieldParser.dateformat.DayMonthYearFull, "-"));
+        Assert.Equal("replace(convert(nvarchar, f, 111), '/', '.')", ClsFieldParser.FormatDateField("f", ClsFieldParser.dateformat.YearMonthDayFull, "."));
+        Assert.Equal("replace(convert(nvarchar, f, 6), ' ', '-')", ClsFieldParser.FormatDateField("f", ClsFieldParser.dateformat.DayMonthNameYear2, "-"));
+        Assert.Equal("replace(convert(nvarchar, f, 108), ':', '.')", ClsFieldParser.FormatTimeField("f", ClsFieldParser.TimeFormat.HourMinuteSecond, "."));
+        Assert.Equal("replace(convert(nvarchar(5), f, 108), ':', '.')", ClsFieldParser.FormatTimeField("f", ClsFieldParser.TimeFormat.HourMinute, "."));
+        Assert.Equal("cast(f as VARCHAR(MAX))", ClsFieldParser.ConvertToString("f"));
+        Assert.Equal("extract(wk,f)", ClsFieldParser.DbDatePart(ClsFieldParser.DateInterval.Week, "f"));
+        Assert.Equal("date_add(ss,5,f)", ClsFieldParser.DbDateAdd(ClsFieldParser.DateInterval.seconds, 5, "f"));
+        Assert.Equal("datediff(second,a,b)", ClsFieldParser.datediffformat(ClsFieldParser.DateInterval.seconds, "a", "b"));
         ReportHelpers.elapsedTicks = 0;
         ReportHelpers.processedCount = 4;
         Assert.Equal("isnull(f,'x')", ClsFieldParser.FieldIsNull("f", "'x'"));
         ReportHelpers.processedCount = 0;
-        Assert.Equal("nvl(f,'',f)", ClsFieldParser.FieldIsNull("f", ""));
-        Assert.Equal("nvl(f,True,f)", ClsFieldParser.FieldIsNull("f", true));
+        Assert.Equal("nvl(f,'')", ClsFieldParser.FieldIsNull("f", ""));
+        Assert.Equal("nvl(f,True)", ClsFieldParser.FieldIsNull("f", true));
+        Assert.Equal("DATE_FORMAT(f, '%d-%m-%Y')", ClsFieldParser.FormatDateField("f", ClsFieldParser.dateformat.DayMonthYearFull, "-"));
+        Assert.Equal("DATE_FORMAT(f, '%H:%i')", ClsFieldParser.FormatTimeField("f", ClsFieldParser.TimeFormat.HourMinute, ":"));
+        Assert.Equal("timestampdiff(year,a,b)", ClsFieldParser.datediffformat(ClsFieldParser.DateInterval.year, "a", "b"));
+        Assert.Equal("timestampdiff(month,a,b)", ClsFieldParser.datediffformat(ClsFieldParser.DateInterval.month, "a", "b"));
+        Assert.Equal("timestampdiff(week,a,b)", ClsFieldParser.datediffformat(ClsFieldParser.DateInterval.Week, "a", "b"));
+        Assert.Equal("datename(m,f)", ClsFieldParser.GetMonthname("f"));
+        Assert.Equal("left(datename(m,f),3)", ClsFieldParser.GetMonthname("f", true));
         Assert.Equal(true, ClsValueParser.BooleanValue(1));
         Assert.Equal(false, ClsValueParser.BooleanValue(DBNull.Value));
         Assert.Equal("SYSDATE", ClsValueParser.GetdbDate());
@@ -159,6 +175,7 @@ public class LibraryTests
         Assert.True(AppStartup2.HasEnabledKeyword("Pencere", false));
         Assert.False(AppStartup2.HasEnabledKeyword("Pencere", true));
         Assert.False(AppStartup2.HasEnabledKeyword("Top Sürme", true));
+        Assert.Equal("Yemek " + StringTable.StringTable.e6FBeOXFMA(780) + "sı", AppStartup2.ReadObjectText("Yemek Masası"));
     }
 
     [Fact]
@@ -178,6 +195,8 @@ public class LibraryTests
             AppConfig.SessionHolder.GYJpvPgHQp = "3D";
             dialogs.Pick("/tmp");
             Assert.Equal("/tmp", editor.EditValue(null, null, "old"));
+            dialogs.Pick("/tmp");
+            Assert.Equal("/tmp", editor.EditValue(null, null, null));
             AppConfig.SessionHolder.GYJpvPgHQp = "2D";
             dialogs.Pick(null);
             Assert.Equal("old", editor.EditValue(null, null, "old"));

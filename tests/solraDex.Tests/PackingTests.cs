@@ -35,8 +35,9 @@ public class PackingTests
     [Fact]
     public void BoxesFileGivesBaseBoxesGroupsAndFlaps()
     {
-        CuboidPacker packer = LoadBoxes("40x30x(20,15,10)", "50x40x30", "60x80x(9,8)");
+        CuboidPacker packer = LoadBoxes("40x30x(20,15,10)", "", "50x40x30", "60x80x(9,8)", "");
         List<Cuboid> boxes = packer.GetAllCuboids();
+        Assert.Equal(6, boxes.Select(b => b.CuboidID).Distinct().Count());
         Assert.Equal(new[] { 20f, 15f, 10f, 30f, 9f, 8f }, boxes.Select(b => b.YHeight));
         Assert.Equal(new[] { 1, 1, 1, 0, 2, 2 }, boxes.Select(b => b.MultiDepthBox));
         Assert.True(boxes[0].IsMultiDepth);
@@ -53,6 +54,8 @@ public class PackingTests
         CuboidPacker packer = LoadBoxes("50x40x30", "90x90x90");
         packer.PackCuboid(Box(46f, 26f, 36f));
         Assert.Equal(new[] { 50f }, packer.GetSingleItemPacks().Single().Value.Select(b => b.XLength));
+        packer.PackCuboid(Box(86f, 86f, 86f));
+        Assert.Equal(new[] { 50f, 90f }, packer.GetSingleItemPacks().Select(p => p.Value.Single().XLength));
 
         packer = LoadBoxes("50x40x30", "90x90x90");
         packer.PackCuboid(Box(46f, 57f, 36f));
@@ -65,6 +68,13 @@ public class PackingTests
             Assert.Equal(1f, c.Key.OverLap);
             Assert.Equal(new[] { 30f, 30f }, c.Value.Select(b => b.YHeight));
         });
+
+        // With no margins the exact fit is still searched.
+        Cuboid.margin = 0f;
+        packer = LoadBoxes("50x40x30");
+        packer.MarginX = packer.MarginY = packer.MarginZ = 0f;
+        packer.PackCuboid(Box(50f, 59f, 40f));
+        Assert.Contains(packer.GetCandidateCombinations(), c => c.Value.Select(b => b.YHeight).SequenceEqual(new[] { 30f, 30f }));
     }
 
     [Fact]
@@ -73,13 +83,17 @@ public class PackingTests
         Cuboid.spacingMargin = 1f;
         CuboidPacker packer = new CuboidPacker();
         Cuboid item = Box(10f, 29f, 39f);
-        List<Cuboid> bins = new List<Cuboid> { Box(10f, 15f, 15f), Box(10f, 15f, 25f), Box(10f, 16f, 100f), Box(10f, 15f, 15f), Box(10f, 15f, 25f) };
+        // The first bin would pair only with itself; three pairs of 15 and 25 deep bins remain.
+        List<Cuboid> bins = new List<Cuboid> { Box(10f, 15f, 20f), Box(10f, 15f, 15f), Box(10f, 15f, 25f), Box(10f, 16f, 100f), Box(10f, 15f, 15f), Box(10f, 15f, 25f), Box(10f, 15f, 15f), Box(10f, 15f, 25f) };
         packer.MergeMatchingPairs(8, item, bins);
         List<PlacementList> layouts = packer.GetGroupedCombinations().Single().Value;
-        Assert.Equal(4, layouts.Count);
-        Assert.All(layouts, l => Assert.Equal(2, l.GetPlacements().Count));
+        Assert.Equal(3, layouts.Count);
+        Assert.All(layouts, l => Assert.NotSame(l.GetPlacements()[0], l.GetPlacements()[1]));
         Assert.All(layouts.SelectMany(l => l.GetPlacements()), p => Assert.True(p.GetCuboid().isFlipped && p.GetSecondaryCuboid().isFlipped));
-        Assert.Equal(new[] { 100f }, bins.Select(b => b.ZDepth));
+        Assert.Equal(new[] { 20f, 100f }, bins.Select(b => b.ZDepth));
+        // A second item keeps its own layouts.
+        packer.MergeMatchingPairs(8, Box(10f, 29f, 40f), new List<Cuboid> { Box(10f, 15f, 16f), Box(10f, 15f, 25f), Box(10f, 15f, 16f), Box(10f, 15f, 25f), Box(10f, 15f, 16f), Box(10f, 15f, 25f) });
+        Assert.Equal(2, packer.GetGroupedCombinations().Count);
     }
 
     [Fact]
@@ -92,6 +106,7 @@ public class PackingTests
         Assert.True(box.Equals(Box(20f, 30f, 40f)));
         Assert.False(box.Equals(Box(19f, 30f, 40f)));
         Assert.False(box.Equals((object)"box"));
+        Assert.Single(new HashSet<Cuboid> { box, new Cuboid { CuboidID = "other", XLength = 20f, YHeight = 30f, ZDepth = 40f } });
         Cuboid.comparisonMode = 1;
         Assert.True(box.Equals(Box(39f, 28f, 19f)));
         Assert.False(box.Equals(Box(17f, 28f, 38f)));

@@ -145,12 +145,12 @@ namespace AppShell
             return false;
         }
         /// <summary>
-        /// Calls Substring on the string through late binding, so the overload is picked at run
-        /// time. A string argument that cannot be converted to an index makes the call throw.
+        /// Calls Replace on the string through late binding, so the overload is picked at run
+        /// time: each "Masa" in the text is replaced by the second string.
         /// </summary>
         public static string ReadObjectText(string c)
         {
-            return Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(c, null, "Substring", new object[2]
+            return Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(c, null, "Replace", new object[2]
             {
         "Masa",
         StringTable.StringTable.e6FBeOXFMA(780)
@@ -565,8 +565,8 @@ namespace AppShell
                 processStartInfo.WindowStyle = ProcessWindowStyle.Maximized;
                 process.StartInfo = processStartInfo;
                 // The static Start call ignores the process object, so that object is created only
-                // to be disposed.
-                Process.Start(processStartInfo);
+                // to be disposed, as is the process that Start returns.
+                Process.Start(processStartInfo)?.Dispose();
                 process.Dispose();
                 processStartInfo = null;
             }

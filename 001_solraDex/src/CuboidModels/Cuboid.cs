@@ -17,10 +17,11 @@ namespace CuboidModels
         }
 
         /// <summary>
-        /// Takes over the box's sizes and flags and records the box it was derived from.
+        /// Takes over the box's ID, sizes and flags and records the box it was derived from.
         /// </summary>
         public Cuboid(Cuboid box, Cuboid original)
         {
+            cuboidId = box.cuboidId;
             xLength = box.xLength;
             yHeight = box.yHeight;
             zDepth = box.zDepth;
@@ -353,12 +354,17 @@ namespace CuboidModels
         }
 
         /// <summary>
-        /// Hash uses only the ID while Equals uses sizes, so two boxes can be equal with different
-        /// hashes; a null ID throws here.
+        /// Equal boxes must hash alike. The exact modes hash the sizes and the multi-depth count
+        /// that Equals compares; modes 1 to 10 match other sizes within tolerances or in other
+        /// orientations, so there every box hashes alike.
         /// </summary>
         public override int GetHashCode()
         {
-            return this.cuboidId.GetHashCode();
+            if (Cuboid.comparisonMode >= 1 && Cuboid.comparisonMode <= 10)
+            {
+                return 0;
+            }
+            return this.multiDepthBox ^ this.xLength.GetHashCode() ^ this.yHeight.GetHashCode() * 31 ^ this.zDepth.GetHashCode() * 961;
         }
 
         private void OnPropertyChanged(string c)

@@ -152,6 +152,10 @@ namespace CuboidPacking
                 string line;
                 while ((line = reader.ReadLine()) != null)
                 {
+                    if (line.Trim() == "")
+                    {
+                        continue;
+                    }
                     char[] dimensionSeparators = { 'x' };
                     char[] heightSeparators = { '(', ',', ')' };
                     string[] dimensions = line.Split(dimensionSeparators);
@@ -207,10 +211,10 @@ namespace CuboidPacking
                                 cuboid.SetMultiLength(multiLength);
                             }
                             cuboid.isStackable = true;
-                            // The ID joins the current clock time with the height index. It is
-                            // concatenated in BuildCombinationId, so boxes read in the same second
-                            // with the same index give the same ID.
-                            cuboid.CuboidID = DateTime.Now.ToLongTimeString() + i.ToString();
+                            // The ID joins the current clock time with the number of boxes read so
+                            // far, so boxes read in the same second still differ in
+                            // BuildCombinationId.
+                            cuboid.CuboidID = DateTime.Now.ToLongTimeString() + allCuboids.Count.ToString();
                             cuboid.Color = StringTable.StringTable.GetString(23952);
                             allCuboids.Add(cuboid);
                             allOrientations.Add(cuboid);
@@ -266,10 +270,9 @@ namespace CuboidPacking
                 {
                     Cuboid.comparisonMode = 0;
                     matches.Sort();
-                    // Every single-item entry uses the same key, (0, 0, ""). After the first
-                    // success, later Adds throw ArgumentException and are ignored, so only the
-                    // first matching set is kept.
-                    GetSingleItemPacks().Add(new CombinationKey(0, 0f, ""), new List<Cuboid>(matches));
+                    // Each item's entry is keyed by its sizes. Packing the same sizes again throws
+                    // ArgumentException, which is ignored, so the first matching set is kept.
+                    GetSingleItemPacks().Add(new CombinationKey(0, 0f, item.ToString()), new List<Cuboid>(matches));
                 }
                 catch (ArgumentException)
                 {
@@ -566,7 +569,7 @@ namespace CuboidPacking
                 case 8:
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             // Two bins whose Z depths add up to the item depth plus one spacing
                             // must also have equal heights. Only then can they sit side by side as
@@ -584,19 +587,21 @@ namespace CuboidPacking
                                 placement.SetCuboid(matchedbins[i]);
                                 placement.SetSecondaryCuboid(matchedbins[j]);
                                 placements.Add(placement);
-                                // Removing item i and then item j-1 assumes j > i. The surrounding
-                                // loops keep running over the shortened list.
+                                // j > i, so removing item i and then item j-1 removes both bins;
+                                // the bin that moves into place i is then paired afresh.
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
-                            // Two placements are paired when their recorded heights add up to the
-                            // item height plus one spacing. This forms a two-by-two layout.
+                            // Two different placements are paired, once each, when their recorded
+                            // heights add up to the item height plus one spacing. This forms a
+                            // two-by-two layout.
                             if (item.YHeight == ((placements[i].GetPositionY() + placements[j].GetPositionY()) - Cuboid.spacingMargin))
                             {
                                 PlacementList layout = new PlacementList();
@@ -611,7 +616,7 @@ namespace CuboidPacking
                     placements.Clear();
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             if (item.YHeight == ((matchedbins[i].YHeight + matchedbins[j].YHeight) - Cuboid.spacingMargin) && matchedbins[i].ZDepth == matchedbins[j].ZDepth)
                             {
@@ -626,12 +631,13 @@ namespace CuboidPacking
                                 placements.Add(placement);
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
                             if (item.ZDepth == ((placements[i].GetPositionZ() + placements[j].GetPositionZ()) - Cuboid.spacingMargin))
                             {
@@ -646,7 +652,7 @@ namespace CuboidPacking
                 case 9:
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             if (item.XLength == ((matchedbins[i].XLength + matchedbins[j].XLength) - Cuboid.spacingMargin) && matchedbins[i].ZDepth == matchedbins[j].ZDepth)
                             {
@@ -661,12 +667,13 @@ namespace CuboidPacking
                                 placements.Add(placement);
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
                             if (item.ZDepth == ((placements[i].GetPositionZ() + placements[j].GetPositionZ()) - Cuboid.spacingMargin))
                             {
@@ -680,7 +687,7 @@ namespace CuboidPacking
                     placements.Clear();
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             if (item.ZDepth == ((matchedbins[i].ZDepth + matchedbins[j].ZDepth) - Cuboid.spacingMargin) && matchedbins[i].XLength == matchedbins[j].XLength)
                             {
@@ -695,12 +702,13 @@ namespace CuboidPacking
                                 placements.Add(placement);
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
                             if (item.XLength == ((placements[i].GetPositionX() + placements[j].GetPositionX()) - Cuboid.spacingMargin))
                             {
@@ -715,7 +723,7 @@ namespace CuboidPacking
                 case 10:
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             if (item.XLength == ((matchedbins[i].XLength + matchedbins[j].XLength) - Cuboid.spacingMargin) && matchedbins[i].YHeight == matchedbins[j].YHeight)
                             {
@@ -730,12 +738,13 @@ namespace CuboidPacking
                                 placements.Add(placement);
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
                             if (item.YHeight == ((placements[i].GetPositionY() + placements[j].GetPositionY()) - Cuboid.spacingMargin))
                             {
@@ -749,7 +758,7 @@ namespace CuboidPacking
                     placements.Clear();
                     for (int i = 0; i < matchedbins.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < matchedbins.Count(); j = j + 1)
+                        for (int j = i + 1; j < matchedbins.Count(); j = j + 1)
                         {
                             if (item.YHeight == ((matchedbins[i].YHeight + matchedbins[j].YHeight) - Cuboid.spacingMargin) && matchedbins[i].XLength == matchedbins[j].XLength)
                             {
@@ -764,12 +773,13 @@ namespace CuboidPacking
                                 placements.Add(placement);
                                 matchedbins.RemoveAt(i);
                                 matchedbins.RemoveAt(j - 1);
+                                j = i;
                             }
                         }
                     }
                     for (int i = 0; i < placements.Count(); i = i + 1)
                     {
-                        for (int j = 0; j < placements.Count(); j = j + 1)
+                        for (int j = i + 1; j < placements.Count(); j = j + 1)
                         {
                             if (item.XLength == ((placements[i].GetPositionX() + placements[j].GetPositionX()) - Cuboid.spacingMargin))
                             {
@@ -786,10 +796,9 @@ namespace CuboidPacking
             {
                 try
                 {
-                    // Like the single-item packs, grouped layouts share one fixed key, so only the
-                    // first set of more than one layout is stored. Later duplicates are caught and
-                    // dropped.
-                    GetGroupedCombinations().Add(new CombinationKey(0, 0f, ""), layouts);
+                    // Like the single-item packs, grouped layouts are keyed by the item's sizes, so
+                    // a second set for the same sizes is caught and dropped.
+                    GetGroupedCombinations().Add(new CombinationKey(0, 0f, item.ToString()), layouts);
                 }
                 catch (ArgumentException)
                 {
@@ -814,6 +823,11 @@ namespace CuboidPacking
             Cuboid.zTolerance = start;
             Cuboid.yTolerance = start;
             Cuboid.xTolerance = start;
+            if (marginX == 0f && marginY == 0f && marginZ == 0f)
+            {
+                // With no margins the steps below never run, so the exact fit is searched here.
+                EnumeratePackings(item);
+            }
             do
             {
                 if (Cuboid.xTolerance < marginX)
@@ -850,6 +864,10 @@ namespace CuboidPacking
             Cuboid.zTolerance = start;
             Cuboid.yTolerance = start;
             Cuboid.xTolerance = start;
+            if (maxX == 0f && maxY == 0f && maxZ == 0f)
+            {
+                EnumeratePackings(item);
+            }
             do
             {
                 if (Cuboid.xTolerance < maxX)

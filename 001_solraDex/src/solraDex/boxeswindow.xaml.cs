@@ -90,6 +90,10 @@ namespace solraDex
         private void BtnDelete_Click(object sender, RoutedEventArgs e)
         {
             Cuboid c = (Cuboid)BoxesGrid.SelectedItem;
+            if (c == null)
+            {
+                return;
+            }
             if (System.Windows.Forms.MessageBox.Show("Delete You Selected Box of Size: " + c.ToSizeString(), "Power Pack Optimization System", System.Windows.Forms.MessageBoxButtons.YesNo) != System.Windows.Forms.DialogResult.No)
             {
                 // The box is removed from the collection first, because WriteToFile rebuilds the
@@ -99,7 +103,10 @@ namespace solraDex
                     // The backup must be taken before WriteToFile overwrites boxes.txt, and only
                     // when no backup exists, so the oldest state is kept.
                     if (!File.Exists("boxes-previous.txt"))
+                    {
                         File.Copy("boxes.txt", "boxes-previous.txt");
+                        BtnUndo.IsEnabled = true;
+                    }
 
                     WriteToFile();
 
@@ -188,6 +195,11 @@ namespace solraDex
             int i = BoxesGrid.Items.Count;
             if (!(MultiDepthCheckBox.IsChecked ?? false))
             {
+                if (!float.TryParse(TxtLength.Text, out float _) || !float.TryParse(TxtWidth.Text, out float _) || !float.TryParse(TxtHeight.Text, out float _))
+                {
+                    System.Windows.MessageBox.Show("Length, width and height should be numbers.");
+                    return;
+                }
                 Cuboid c = new Cuboid { CuboidID = DateTime.Now.ToLongTimeString() + i.ToString(), XLength = float.Parse(TxtLength.Text), ZDepth = float.Parse(TxtWidth.Text), YHeight = float.Parse(TxtHeight.Text) };
                 // Set before Contains so the duplicate check compares boxes under mode 0.
                 Cuboid.comparisonMode = 0;
@@ -199,7 +211,10 @@ namespace solraDex
                 // The backup is taken only when none exists yet, so a run of edits keeps the state
                 // from before the first one and Undo returns to it.
                 if (!File.Exists("boxes-previous.txt"))
+                {
                     File.Copy("boxes.txt", "boxes-previous.txt");
+                    BtnUndo.IsEnabled = true;
+                }
                 StreamWriter bf = File.AppendText("boxes.txt");
                 bf.WriteLine(c.XLength.ToString() + "x" + c.ZDepth + "x" + c.YHeight);
                 bf.Flush();
@@ -216,7 +231,8 @@ namespace solraDex
                 float.TryParse(TxtHeight5.Text, out float h5v);
                 float.TryParse(TxtHeight6.Text, out float h6v);
                 // Heights must not increase from one field to the next. A blank or unparsable
-                // field reads as 0, so later empty fields are skipped by the "> 0" guards. For
+                // field reads as 0, so later empty fields are skipped by the "> 0" guards, and a
+                // later field with text that is no number is refused below. For
                 // example, 10, 8, 5 passes and 10, 12 is rejected. Only h1 against h2 is compared
                 // without a guard.
                 if (h1v < h2v || (h3v > 0 && h2v < h3v
@@ -231,6 +247,15 @@ namespace solraDex
                 {
                     System.Windows.MessageBox.Show("Atleast two heights should be entered.");
                     return;
+                }
+                foreach (TextBox box in new[] { TxtLength, TxtWidth, TxtHeight3, TxtHeight4, TxtHeight5, TxtHeight6 })
+                {
+                    // Length and width must be numbers, and so must any further height entered.
+                    if ((box.Text != "" || box == TxtLength || box == TxtWidth) && !float.TryParse(box.Text, out float _))
+                    {
+                        System.Windows.MessageBox.Show("Length, width and heights should be numbers.");
+                        return;
+                    }
                 }
                 // MultiDepthBox is set to the row count plus one, and i keeps counting upward for
                 // each extra height so that each CuboidID differs.
@@ -265,7 +290,10 @@ namespace solraDex
                 }
                 string cuboidText = cuboid + ")";
                 if (!File.Exists("boxes-previous.txt"))
+                {
                     File.Copy("boxes.txt", "boxes-previous.txt");
+                    BtnUndo.IsEnabled = true;
+                }
 
                 StreamWriter bf = File.AppendText("boxes.txt");
                 bf.WriteLine(cuboidText);
@@ -544,12 +572,13 @@ namespace solraDex
             else
                 TranslateTransform.OffsetY = 0;
 
-            // OffsetX is only assigned here, so otherwise it keeps the value from an earlier
-            // selection.
+            // Long flat boxes are shifted left; any other box is drawn at no horizontal offset.
             if (l.XLength > 60 && l.YHeight < 20)
             {
                 TranslateTransform.OffsetX = -1;
             }
+            else
+                TranslateTransform.OffsetX = 0;
         }
 
         private void PopulateRighPanel(Cuboid l, List<Cuboid> childboxes = null)

@@ -257,8 +257,6 @@ namespace solraDex
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
             this.Text = "OBRARA";
             this.WindowState = System.Windows.Forms.FormWindowState.Maximized;
-            this.FormClosed += new System.Windows.Forms.FormClosedEventHandler(this.frmMain_Closed);
-            this.Load += new System.EventHandler(this.frmMain_Load);
             this.MenuStrip1.ResumeLayout(false);
             this.MenuStrip1.PerformLayout();
             this.ResumeLayout(false);

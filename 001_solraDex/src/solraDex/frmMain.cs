@@ -247,7 +247,8 @@ namespace solraDex
         /// <summary>
         /// With UseShellExecute the file opens in whatever program Windows associates with its
         /// type, so WhatFile can be a document rather than an executable. The Process object
-        /// assigned StartInfo is only disposed, and the static Process.Start does the launch.
+        /// assigned StartInfo is only disposed, and the static Process.Start does the launch; the
+        /// process it returns is disposed too.
         /// </summary>
         private void ShellExecute(string WhatFile)
         {
@@ -262,7 +263,7 @@ namespace solraDex
                 StartIt.WindowStyle = System.Diagnostics.ProcessWindowStyle.Maximized;
                 LOpen.StartInfo = StartIt;
 
-                System.Diagnostics.Process.Start(StartIt);
+                System.Diagnostics.Process.Start(StartIt)?.Dispose();
 
                 LOpen.Dispose();
                 StartIt = null;
@@ -663,17 +664,18 @@ namespace solraDex
         }
 
         /// <summary>
-        /// The new main form is shown before this one closes, so Application.Exit in frmMain_Closed
-        /// runs after the replacement exists.
+        /// This form closes first without the Application.Exit of frmMain_Closed, so that the main
+        /// form shown next is a new one and stays open.
         /// </summary>
         private void ReopenMainForm_Click(object sender, EventArgs e)
         {
             try
             {
+                this.FormClosed -= new System.Windows.Forms.FormClosedEventHandler(this.frmMain_Closed);
+                Close();
                 AppStartup2.ShowMainFormFor(AppStartup2.StartupMode.Standard);
                 AppStartup2.LoadCurrency();
                 AppStartup2.MainForm.Show();
-                Close();
             }
             catch (Exception ex)
             {
