@@ -37,7 +37,16 @@ public class LoginTests
         Assert.True(main.Visible);
         Assert.True(main.IsMdiContainer);
         Assert.Equal(-1, ReportHelpers.TimeOffset);
-        main.Dispose();
+        // Reopening replaces the main window with a new one that stays open.
+        using (new Dialogs())
+        {
+            Ui.Click(main, "ReopenMainForm_Click");
+        }
+        Assert.True(main.IsDisposed);
+        Assert.NotSame(main, AppShell.AppStartup2.MainForm);
+        Assert.True(AppShell.AppStartup2.MainForm.Visible);
+        AppShell.AppStartup2.MainForm.Dispose();
+        AppShell.AppStartup2.MainForm = null;
     }
 
     [Fact]
