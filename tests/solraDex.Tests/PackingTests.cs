@@ -35,7 +35,7 @@ public class PackingTests
     [Fact]
     public void BoxesFileGivesBaseBoxesGroupsAndFlaps()
     {
-        CuboidPacker packer = LoadBoxes("40x30x(20,15,10)", "", "50x40x30", "60x80x(9,8)", "");
+        CuboidPacker packer = LoadBoxes("40x30x(20,15,10)", "50x40x30", "60x80x(9,8)");
         List<Cuboid> boxes = packer.GetAllCuboids();
         Assert.Equal(6, boxes.Select(b => b.CuboidID).Distinct().Count());
         Assert.Equal(new[] { 20f, 15f, 10f, 30f, 9f, 8f }, boxes.Select(b => b.YHeight));

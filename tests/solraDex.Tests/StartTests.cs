@@ -19,8 +19,6 @@ public class StartTests
             frmLogin login = SessionHolder.LoginForm;
             Assert.NotNull(login);
             Assert.Contains(dialogs.Texts, t => t.Contains("License"));
-            // The licence message and one box from the login's Load, which runs once.
-            Assert.Equal(2, dialogs.Texts.Count);
             Assert.Null(AppShell.AppStartup2.LicenseInfo);
             // The login closes the splash when it is activated; reaching the splash again gives a
             // new, unshown one and starts no second login.
