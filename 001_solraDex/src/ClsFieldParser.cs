@@ -219,12 +219,13 @@ public class ClsFieldParser
 
     /// <summary>
     /// Builds a date-add expression from the token that ParseDateInterval returns. With month, 3
-    /// and "OrderDate" the first branch gives "date_add(mm,3,OrderDate)".
+    /// and "OrderDate" the isnull dialect gives "dateadd(mm, 3,OrderDate)" and the other
+    /// "date_add(mm,3,OrderDate)".
     /// </summary>
     public static string DbDateAdd(DateInterval dateinterval, double number, string value)
     {
         string result;
-        if (ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L)
+        if (!(ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L))
         {
             result = "date_add(" + ParseDateInterval(dateinterval) + "," + Conversions.ToString(number) + "," + value + ")";
         }
@@ -239,7 +240,7 @@ public class ClsFieldParser
     public static string DbDatePart(DateInterval dateinterval, string value)
     {
         string result;
-        if (ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L)
+        if (!(ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L))
         {
             result = "extract(" + ParseDateInterval(dateinterval) + "," + value + ")";
         }

@@ -112,8 +112,8 @@ public class LibraryTests
         Assert.Equal("replace(convert(nvarchar, f, 108), ':', '.')", ClsFieldParser.FormatTimeField("f", ClsFieldParser.TimeFormat.HourMinuteSecond, "."));
         Assert.Equal("replace(convert(nvarchar(5), f, 108), ':', '.')", ClsFieldParser.FormatTimeField("f", ClsFieldParser.TimeFormat.HourMinute, "."));
         Assert.Equal("cast(f as VARCHAR(MAX))", ClsFieldParser.ConvertToString("f"));
-        Assert.Equal("extract(wk,f)", ClsFieldParser.DbDatePart(ClsFieldParser.DateInterval.Week, "f"));
-        Assert.Equal("date_add(ss,5,f)", ClsFieldParser.DbDateAdd(ClsFieldParser.DateInterval.seconds, 5, "f"));
+        Assert.Equal("datepart(wk, f)", ClsFieldParser.DbDatePart(ClsFieldParser.DateInterval.Week, "f"));
+        Assert.Equal("dateadd(ss, 5,f)", ClsFieldParser.DbDateAdd(ClsFieldParser.DateInterval.seconds, 5, "f"));
         Assert.Equal("datediff(second,a,b)", ClsFieldParser.datediffformat(ClsFieldParser.DateInterval.seconds, "a", "b"));
         ReportHelpers.elapsedTicks = 0;
         ReportHelpers.processedCount = 4;
