@@ -816,48 +816,14 @@ namespace CuboidPacking
             Cuboid.yTolerance = marginY;
             Cuboid.zTolerance = marginZ;
             RegisterSingleItem(item);
-            // All three tolerances start at zero and rise by 1 per step up to their margins. Each
-            // step reruns EnumeratePackings, so candidates are gathered from the tightest fit
-            // outward. Example: margins 2,1,1 lead to about five enumerations.
-            float start = 0f;
-            Cuboid.zTolerance = start;
-            Cuboid.yTolerance = start;
-            Cuboid.xTolerance = start;
-            if (marginX == 0f && marginY == 0f && marginZ == 0f)
-            {
-                // With no margins the steps below never run, so the exact fit is searched here.
-                EnumeratePackings(item);
-            }
-            do
-            {
-                if (Cuboid.xTolerance < marginX)
-                {
-                    EnumeratePackings(item);
-                    Cuboid.xTolerance = Cuboid.xTolerance + 1f;
-                }
-                do
-                {
-                    if (Cuboid.yTolerance < marginY)
-                    {
-                        EnumeratePackings(item);
-                        Cuboid.yTolerance = Cuboid.yTolerance + 1f;
-                    }
-                    do
-                    {
-                        if (Cuboid.zTolerance < marginZ)
-                        {
-                            EnumeratePackings(item);
-                            Cuboid.zTolerance = Cuboid.zTolerance + 1f;
-                        }
-                    } while (Cuboid.zTolerance < marginZ);
-                    // Z is reset after each Y step and Y after each X step, so the inner axes are
-                    // swept again on every outer step.
-                    Cuboid.zTolerance = 0f;
-                } while (Cuboid.yTolerance < marginY);
-                Cuboid.yTolerance = 0f;
-            } while (Cuboid.xTolerance < marginX);
+            ScanTolerances(item, marginX, marginY, marginZ);
         }
 
+        /// <summary>
+        /// All three tolerances start at zero and rise by 1 per step up to their maxima. Each step
+        /// reruns EnumeratePackings, so candidates are gathered from the tightest fit outward.
+        /// Example: maxima 2,1,1 lead to about five enumerations.
+        /// </summary>
         private void ScanTolerances(Cuboid item, float maxX, float maxY, float maxZ)
         {
             float start = 0f;
@@ -866,6 +832,7 @@ namespace CuboidPacking
             Cuboid.xTolerance = start;
             if (maxX == 0f && maxY == 0f && maxZ == 0f)
             {
+                // With no maxima the steps below never run, so the exact fit is searched here.
                 EnumeratePackings(item);
             }
             do
@@ -890,6 +857,8 @@ namespace CuboidPacking
                             Cuboid.zTolerance = Cuboid.zTolerance + 1f;
                         }
                     } while (Cuboid.zTolerance < maxZ);
+                    // Z is reset after each Y step and Y after each X step, so the inner axes are
+                    // swept again on every outer step.
                     Cuboid.zTolerance = 0f;
                 } while (Cuboid.yTolerance < maxY);
                 Cuboid.yTolerance = 0f;
