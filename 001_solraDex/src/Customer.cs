@@ -11,7 +11,7 @@ using System.ComponentModel;
 /// </summary>
 public class Customer
 {
-    private string PkeXilv9lQ;
+    private string _dmsPath;
 
     /// <summary>
     /// Opens a folder picker instead of plain text editing.
@@ -22,11 +22,11 @@ public class Customer
     {
         get
         {
-            return PkeXilv9lQ;
+            return _dmsPath;
         }
         set
         {
-            PkeXilv9lQ = value;
+            _dmsPath = value;
         }
     }
 }

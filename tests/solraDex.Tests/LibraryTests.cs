@@ -188,19 +188,19 @@ public class LibraryTests
         }
         Editors.FolderPathEditor editor = new Editors.FolderPathEditor();
         Assert.Equal(UITypeEditorEditStyle.Modal, editor.GetEditStyle(null));
-        AppConfig.SessionHolder.GYJpvPgHQp = "";
+        AppConfig.SessionHolder.ViewMode = "";
         Assert.Equal("old", editor.EditValue(null, null, "old"));
         using (Dialogs dialogs = new Dialogs())
         {
-            AppConfig.SessionHolder.GYJpvPgHQp = "3D";
+            AppConfig.SessionHolder.ViewMode = "3D";
             dialogs.Pick("/tmp");
             Assert.Equal("/tmp", editor.EditValue(null, null, "old"));
             dialogs.Pick("/tmp");
             Assert.Equal("/tmp", editor.EditValue(null, null, null));
-            AppConfig.SessionHolder.GYJpvPgHQp = "2D";
+            AppConfig.SessionHolder.ViewMode = "2D";
             dialogs.Pick(null);
             Assert.Equal("old", editor.EditValue(null, null, "old"));
         }
-        AppConfig.SessionHolder.GYJpvPgHQp = null;
+        AppConfig.SessionHolder.ViewMode = null;
     }
 }

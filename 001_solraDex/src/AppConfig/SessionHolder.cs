@@ -12,6 +12,6 @@ namespace AppConfig
         public static string UserCode;
         public static long ValidUserStatus;
         public static long CompanyId;
-        public static string GYJpvPgHQp;
+        public static string ViewMode;
     }
 }

@@ -1,6 +1,5 @@
 using System;
 using System.ComponentModel;
-using System.Runtime.CompilerServices;
 using System.Drawing.Design;
 using System.Windows.Forms;
 
@@ -17,7 +16,7 @@ namespace Editors
             this.fileDialog = new OpenFileDialog();
         }
 
-        public override UITypeEditorEditStyle GetEditStyle(ITypeDescriptorContext c)
+        public override UITypeEditorEditStyle GetEditStyle(ITypeDescriptorContext context)
         {
             return UITypeEditorEditStyle.Modal;
         }
@@ -27,48 +26,41 @@ namespace Editors
         /// session value is "2D" or "3D"; otherwise, or when no folder is picked, falls back to the
         /// base editor, which leaves the value unchanged.
         /// </summary>
-        public override object EditValue(ITypeDescriptorContext c, IServiceProvider e, object x)
+        public override object EditValue(ITypeDescriptorContext context, IServiceProvider provider, object value)
         {
-            FolderBrowserDialog bharDiRv = null;
-            string text = SessionHolder.GYJpvPgHQp;
-            bool flag = Operators.CompareString(text, "2D", false) == 0;
-            if (flag)
+            string viewMode = SessionHolder.ViewMode;
+            if (Operators.CompareString(viewMode, "2D", false) == 0)
             {
-                using (bharDiRv = new FolderBrowserDialog())
+                using (FolderBrowserDialog folderDialog = new FolderBrowserDialog())
                 {
-                    bool flag2 = x != null;
-                    if (flag2)
+                    if (value != null)
                     {
-                        bharDiRv.SelectedPath = x.ToString();
+                        folderDialog.SelectedPath = value.ToString();
                     }
-                    bharDiRv.ShowDialog();
+                    folderDialog.ShowDialog();
                     // An empty path means the dialog was cancelled, so the old value is kept.
-                    bool flag3 = Operators.CompareString(bharDiRv.SelectedPath, "", false) != 0;
-                    if (flag3)
+                    if (Operators.CompareString(folderDialog.SelectedPath, "", false) != 0)
                     {
-                        return bharDiRv.SelectedPath;
+                        return folderDialog.SelectedPath;
                     }
                 }
             }
-            bool flag4 = Operators.CompareString(text, "3D", false) == 0;
-            if (flag4)
+            if (Operators.CompareString(viewMode, "3D", false) == 0)
             {
-                using (FolderBrowserDialog bharDiRv2 = new FolderBrowserDialog())
+                using (FolderBrowserDialog folderDialog = new FolderBrowserDialog())
                 {
-                    bool flag5 = x != null;
-                    if (flag5)
+                    if (value != null)
                     {
-                        bharDiRv2.SelectedPath = x.ToString();
+                        folderDialog.SelectedPath = value.ToString();
                     }
-                    bharDiRv2.ShowDialog();
-                    bool flag6 = Operators.CompareString(bharDiRv2.SelectedPath, "", false) != 0;
-                    if (flag6)
+                    folderDialog.ShowDialog();
+                    if (Operators.CompareString(folderDialog.SelectedPath, "", false) != 0)
                     {
-                        return bharDiRv2.SelectedPath;
+                        return folderDialog.SelectedPath;
                     }
                 }
             }
-            return base.EditValue(c, e, RuntimeHelpers.GetObjectValue(x));
+            return base.EditValue(context, provider, value);
         }
 
         private OpenFileDialog fileDialog;
