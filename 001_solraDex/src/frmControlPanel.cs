@@ -749,43 +749,43 @@ public class frmControlPanel : Form
 		PerformLayout();
 	}
 
-	private void btnClose_Click(System.Object c, System.EventArgs e)
+	private void btnClose_Click(System.Object sender, System.EventArgs e)
 	{
 		try
 		{
 			Close();
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
-	private void frmControlPanel_FormClosing(System.Object c, System.Windows.Forms.FormClosingEventArgs e)
+	private void frmControlPanel_FormClosing(System.Object sender, System.Windows.Forms.FormClosingEventArgs e)
 	{
 		try
 		{
 			AppConfig.SessionHolder.ControlPanelForm = null;
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
 
-	private void frmControlPanel_Load(System.Object c, System.EventArgs e)
+	private void frmControlPanel_Load(System.Object sender, System.EventArgs e)
 	{
 		try
 		{
 			LoadSettings();
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -798,10 +798,10 @@ public class frmControlPanel : Form
 			AppShell.AppStartup2.SetSerialNumber(strParentFolderSaveLocation);
 			Interaction.MsgBox("Data Saved successfully.", Microsoft.VisualBasic.MsgBoxStyle.Information, "IRRPOS");
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -813,10 +813,10 @@ public class frmControlPanel : Form
 			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET BackupPassword = '" + strBackupPasswordSaveLocation.Replace("'", "''") + "'");
 			Interaction.MsgBox("Data Saved successfully.", Microsoft.VisualBasic.MsgBoxStyle.Information, "IRRPOS");
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -828,10 +828,10 @@ public class frmControlPanel : Form
 			LoadParentFolder();
 			LoadBackupPassword();
 		}
-		catch (Exception c)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(c);
-			Interaction.MsgBox(c.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -842,10 +842,10 @@ public class frmControlPanel : Form
 			string strPassword = Conversions.ToString(clsDataStore.Access.GetSingleValue("SELECT BackupPassword FROM ControlPanel"));
 			txtBackupPassword.Text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(strPassword), "", strPassword));
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -856,14 +856,14 @@ public class frmControlPanel : Form
 			string strParentFolder = Conversions.ToString(clsDataStore.Access.GetSingleValue("SELECT " + ClsFieldParser.FieldIsNull("ParentFolder", "") + " AS ParentFolder FROM ControlPanel WHERE CPId=" + Conversions.ToString(3)));
 			txtFolderPath.Text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(strParentFolder), "", strParentFolder));
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, Microsoft.VisualBasic.MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
-	private void btnClear_Click(System.Object c, System.EventArgs e)
+	private void btnClear_Click(System.Object sender, System.EventArgs e)
 	{
 		try
 		{
@@ -891,10 +891,10 @@ public class frmControlPanel : Form
 				Interaction.MsgBox(strMsg, MsgBoxStyle.Critical, "IRRPOS");
 			}
 		}
-		catch (Exception ar)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(ar);
-			Interaction.MsgBox(ar.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -908,10 +908,10 @@ public class frmControlPanel : Form
 				System.IO.Directory.CreateDirectory(p_strFolderPath);
 			}
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -925,10 +925,10 @@ public class frmControlPanel : Form
 				System.IO.Directory.Delete(p_strFolderPath);
 			}
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -946,10 +946,10 @@ public class frmControlPanel : Form
 				System.IO.File.Delete(strFileName);
 			}
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
@@ -969,29 +969,29 @@ public class frmControlPanel : Form
 				Interaction.MsgBox("You Do Not Have Write Access to this Folder.<br>Folder Write Access Is Required To Update The Software.<br>Please Ask Your Service Provider To Assign you Write Access to this Folder.", MsgBoxStyle.Critical, "IRRPOS");
 			}
 		}
-		catch (Exception e)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(e);
-			Interaction.MsgBox(e.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
-	private void btnSave_Click(System.Object c, System.EventArgs e)
+	private void btnSave_Click(System.Object sender, System.EventArgs e)
 	{
 		try
 		{
 			SaveParentFolder();
 			LoadParentFolder();
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
 
-	private void btnBrowse_Click(System.Object c, System.EventArgs e)
+	private void btnBrowse_Click(System.Object sender, System.EventArgs e)
 	{
 		var fd = new System.Windows.Forms.FolderBrowserDialog();
 		fd.ShowDialog();
@@ -1001,24 +1001,24 @@ public class frmControlPanel : Form
 		}
 	}
 
-	private void btnSavePassword_Click(System.Object c, System.EventArgs e)
+	private void btnSavePassword_Click(System.Object sender, System.EventArgs e)
 	{
 		try
 		{
 			SaveBackupPassword();
 			LoadBackupPassword();
 		}
-		catch (Exception x)
+		catch (Exception ex)
 		{
-			ProjectData.SetProjectError(x);
-			Interaction.MsgBox(x.Message, MsgBoxStyle.Critical, "IRRPOS");
+			ProjectData.SetProjectError(ex);
+			Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "IRRPOS");
 			ProjectData.ClearProjectError();
 		}
 	}
-	private void UltraTabControl1_SelectedTabChanged(System.Object c, Infragistics.Win.UltraWinTabControl.SelectedTabChangedEventArgs e)
+	private void UltraTabControl1_SelectedTabChanged(System.Object sender, Infragistics.Win.UltraWinTabControl.SelectedTabChangedEventArgs e)
 	{
 	}
-	private void BaseToolStrip_ItemClicked(System.Object c, System.Windows.Forms.ToolStripItemClickedEventArgs e)
+	private void BaseToolStrip_ItemClicked(System.Object sender, System.Windows.Forms.ToolStripItemClickedEventArgs e)
 	{
 	}
 }

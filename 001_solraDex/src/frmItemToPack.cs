@@ -48,7 +48,7 @@ public class frmItemToPack : Form
     /// Any parse failure, config read failure or packing failure lands in the catch, shows a
     /// message and keeps the dialog open; the form closes only after doPacking returns.
     /// </summary>
-    private void btnOK_Click(object c, EventArgs e)
+    private void btnOK_Click(object sender, EventArgs e)
     {
         if (StringTable.StringTable.wodBlGYEIs(76))
         {
@@ -88,7 +88,7 @@ public class frmItemToPack : Form
         ((solraDex.window1)System.Windows.Application.Current.MainWindow).doPacking(length, width, height, fragilePadding, marginX, marginY, marginZ, minOverlap, 0);
     }
 
-    private void btnCancel_Click(object c, EventArgs e)
+    private void btnCancel_Click(object sender, EventArgs e)
     {
         Close();
     }

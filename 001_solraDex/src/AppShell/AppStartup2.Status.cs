@@ -11,9 +11,9 @@ namespace AppShell
 
         private static string _licenseStatus;
 
-        public static void SetLicenseStatus(string c)
+        public static void SetLicenseStatus(string value)
         {
-            _licenseStatus = c;
+            _licenseStatus = value;
         }
     }
 }

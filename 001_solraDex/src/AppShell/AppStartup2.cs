@@ -44,49 +44,49 @@ namespace AppShell
         {
             return _licenseKey;
         }
-        public static void SetLicenseKey(string c)
+        public static void SetLicenseKey(string value)
         {
-            _licenseKey = c;
+            _licenseKey = value;
         }
         public static string GetLicenseOwner()
         {
             return _licenseOwner;
         }
-        public static void SetLicenseOwner(string c)
+        public static void SetLicenseOwner(string value)
         {
-            _licenseOwner = c;
+            _licenseOwner = value;
         }
         public static string GetLicenseProduct()
         {
             return _licenseProduct;
         }
-        public static void SetLicenseProduct(string c)
+        public static void SetLicenseProduct(string value)
         {
-            _licenseProduct = c;
+            _licenseProduct = value;
         }
         public static string GetLicenseExpiry()
         {
             return _licenseExpiry;
         }
-        public static void SetLicenseExpiry(string c)
+        public static void SetLicenseExpiry(string value)
         {
-            _licenseExpiry = c;
+            _licenseExpiry = value;
         }
         public static bool GetIsRegistered()
         {
             return _isRegistered;
         }
-        public static void SetIsRegistered(bool c)
+        public static void SetIsRegistered(bool value)
         {
-            _isRegistered = c;
+            _isRegistered = value;
         }
         public static string GetSerialNumber()
         {
             return _serialNumber;
         }
-        public static void SetSerialNumber(string c)
+        public static void SetSerialNumber(string value)
         {
-            _serialNumber = c;
+            _serialNumber = value;
         }
         public static string Currency
         {
@@ -103,17 +103,17 @@ namespace AppShell
         {
             return _trialMode;
         }
-        public static void SetTrialMode(bool c)
+        public static void SetTrialMode(bool value)
         {
-            _trialMode = c;
+            _trialMode = value;
         }
         public static string GetSupportContact()
         {
             return _supportContact;
         }
-        public static void SetSupportContact(string c)
+        public static void SetSupportContact(string value)
         {
-            _supportContact = c;
+            _supportContact = value;
         }
         public static void ShowWelcomeSplash()
         {
@@ -124,21 +124,21 @@ namespace AppShell
         /// case-sensitive and "masa" does not match "Masa". InStr returns zero for a null or empty
         /// string, so these inputs give false.
         /// </summary>
-        public static bool ContainsBlockedText(string c)
+        public static bool ContainsBlockedText(string text)
         {
-            if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+            if (Strings.InStr(text, "Masa", CompareMethod.Binary) > 0)
             {
                 return true;
             }
-            if (Strings.InStr(c, "Dolap", CompareMethod.Binary) > 0)
+            if (Strings.InStr(text, "Dolap", CompareMethod.Binary) > 0)
             {
                 return true;
             }
-            if (Strings.InStr(c, "Karye", CompareMethod.Binary) > 0)
+            if (Strings.InStr(text, "Karye", CompareMethod.Binary) > 0)
             {
                 return true;
             }
-            if (Strings.InStr(c, "Çekmece", CompareMethod.Binary) > 0)
+            if (Strings.InStr(text, "Çekmece", CompareMethod.Binary) > 0)
             {
                 return true;
             }
@@ -148,9 +148,9 @@ namespace AppShell
         /// Calls Replace on the string through late binding, so the overload is picked at run
         /// time: each "Masa" in the text is replaced by the second string.
         /// </summary>
-        public static string ReadObjectText(string c)
+        public static string ReadObjectText(string text)
         {
-            return Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(c, null, "Replace", new object[2]
+            return Conversions.ToString(RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(text, null, "Replace", new object[2]
             {
         "Masa",
         StringTable.StringTable.e6FBeOXFMA(780)
@@ -164,12 +164,12 @@ namespace AppShell
         /// mode leaves MainForm null. An error while building the form is shown in a message box
         /// and not rethrown.
         /// </summary>
-        public static void ShowMainFormFor(StartupMode c)
+        public static void ShowMainFormFor(StartupMode mode)
         {
             try
             {
                 MainForm = null;
-                switch (c)
+                switch (mode)
                 {
                     case StartupMode.Standard:
                         MainForm = ApplicationRoot.WindowRegistry.WindowSet.frmMain;
@@ -191,239 +191,239 @@ namespace AppShell
         /// match. The search is case-sensitive. "Masa" is tested twice, and both "Cekmece" and
         /// "Çekmece" are checked so the word is found with or without the cedilla.
         /// </summary>
-        public static bool HasEnabledKeyword(string c, bool e)
+        public static bool HasEnabledKeyword(string text, bool stopEarly)
         {
-            bool x = false;
+            bool found = false;
             bool result;
             try
             {
-                if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+                if (Strings.InStr(text, "Masa", CompareMethod.Binary) > 0)
                 {
-                    x = true;
-                    result = x;
+                    found = true;
+                    result = found;
                 }
                 else
                 {
-                    if (Strings.InStr(c, "Dolap", CompareMethod.Binary) > 0)
+                    if (Strings.InStr(text, "Dolap", CompareMethod.Binary) > 0)
                     {
-                        x = true;
-                        result = x;
+                        found = true;
+                        result = found;
                     }
                     else
                     {
-                        if (Strings.InStr(c, "Karye", CompareMethod.Binary) > 0)
+                        if (Strings.InStr(text, "Karye", CompareMethod.Binary) > 0)
                         {
-                            x = true;
-                            result = x;
+                            found = true;
+                            result = found;
                         }
                         else
                         {
-                            if (Strings.InStr(c, "Yatak", CompareMethod.Binary) > 0)
+                            if (Strings.InStr(text, "Yatak", CompareMethod.Binary) > 0)
                             {
-                                x = true;
-                                result = x;
+                                found = true;
+                                result = found;
                             }
                             else
                             {
-                                if (Strings.InStr(c, "Koltuk", CompareMethod.Binary) > 0)
+                                if (Strings.InStr(text, "Koltuk", CompareMethod.Binary) > 0)
                                 {
-                                    x = true;
-                                    result = x;
+                                    found = true;
+                                    result = found;
                                 }
                                 else
                                 {
-                                    if (Strings.InStr(c, "Sehpa", CompareMethod.Binary) > 0)
+                                    if (Strings.InStr(text, "Sehpa", CompareMethod.Binary) > 0)
                                     {
-                                        x = true;
-                                        result = x;
+                                        found = true;
+                                        result = found;
                                     }
                                     else
                                     {
-                                        if (Strings.InStr(c, "Raf", CompareMethod.Binary) > 0)
+                                        if (Strings.InStr(text, "Raf", CompareMethod.Binary) > 0)
                                         {
-                                            x = true;
-                                            result = x;
+                                            found = true;
+                                            result = found;
                                         }
                                         else
                                         {
-                                            if (Strings.InStr(c, "Ayna", CompareMethod.Binary) > 0)
+                                            if (Strings.InStr(text, "Ayna", CompareMethod.Binary) > 0)
                                             {
-                                                x = true;
-                                                result = x;
+                                                found = true;
+                                                result = found;
                                             }
                                             else
                                             {
-                                                if (Strings.InStr(c, "Mermer", CompareMethod.Binary) > 0)
+                                                if (Strings.InStr(text, "Mermer", CompareMethod.Binary) > 0)
                                                 {
-                                                    x = true;
-                                                    result = x;
+                                                    found = true;
+                                                    result = found;
                                                 }
                                                 else
                                                 {
-                                                    if (Strings.InStr(c, "Cekmece", CompareMethod.Binary) > 0)
+                                                    if (Strings.InStr(text, "Cekmece", CompareMethod.Binary) > 0)
                                                     {
-                                                        x = true;
-                                                        result = x;
+                                                        found = true;
+                                                        result = found;
                                                     }
                                                     else
                                                     {
-                                                        if (Strings.InStr(c, "TV", CompareMethod.Binary) > 0)
+                                                        if (Strings.InStr(text, "TV", CompareMethod.Binary) > 0)
                                                         {
-                                                            x = true;
-                                                            result = x;
+                                                            found = true;
+                                                            result = found;
                                                         }
                                                         else
                                                         {
-                                                            if (Strings.InStr(c, "Komod", CompareMethod.Binary) > 0)
+                                                            if (Strings.InStr(text, "Komod", CompareMethod.Binary) > 0)
                                                             {
-                                                                x = true;
-                                                                result = x;
+                                                                found = true;
+                                                                result = found;
                                                             }
                                                             else
                                                             {
-                                                                if (Strings.InStr(c, "Yemek", CompareMethod.Binary) > 0)
+                                                                if (Strings.InStr(text, "Yemek", CompareMethod.Binary) > 0)
                                                                 {
-                                                                    x = true;
-                                                                    result = x;
+                                                                    found = true;
+                                                                    result = found;
                                                                 }
                                                                 else
                                                                 {
-                                                                    if (Strings.InStr(c, "Çekmece", CompareMethod.Binary) > 0)
+                                                                    if (Strings.InStr(text, "Çekmece", CompareMethod.Binary) > 0)
                                                                     {
-                                                                        x = true;
-                                                                        result = x;
+                                                                        found = true;
+                                                                        result = found;
                                                                     }
                                                                     else
                                                                     {
-                                                                        if (Strings.InStr(c, "Bekleme", CompareMethod.Binary) > 0)
+                                                                        if (Strings.InStr(text, "Bekleme", CompareMethod.Binary) > 0)
                                                                         {
-                                                                            x = true;
-                                                                            result = x;
+                                                                            found = true;
+                                                                            result = found;
                                                                         }
                                                                         else
                                                                         {
-                                                                            if (Strings.InStr(c, "Döner", CompareMethod.Binary) > 0)
+                                                                            if (Strings.InStr(text, "Döner", CompareMethod.Binary) > 0)
                                                                             {
-                                                                                x = true;
-                                                                                result = x;
+                                                                                found = true;
+                                                                                result = found;
                                                                             }
                                                                             else
                                                                             {
-                                                                                if (Strings.InStr(c, "Masa", CompareMethod.Binary) > 0)
+                                                                                if (Strings.InStr(text, "Masa", CompareMethod.Binary) > 0)
                                                                                 {
-                                                                                    x = true;
-                                                                                    result = x;
+                                                                                    found = true;
+                                                                                    result = found;
                                                                                 }
                                                                                 else
                                                                                 {
-                                                                                    if (Strings.InStr(c, "Çalı", CompareMethod.Binary) > 0)
+                                                                                    if (Strings.InStr(text, "Çalı", CompareMethod.Binary) > 0)
                                                                                     {
-                                                                                        x = true;
-                                                                                        result = x;
+                                                                                        found = true;
+                                                                                        result = found;
                                                                                     }
                                                                                     else
                                                                                     {
-                                                                                        if (Strings.InStr(c, "Gard", CompareMethod.Binary) > 0)
+                                                                                        if (Strings.InStr(text, "Gard", CompareMethod.Binary) > 0)
                                                                                         {
-                                                                                            x = true;
-                                                                                            result = x;
+                                                                                            found = true;
+                                                                                            result = found;
                                                                                         }
                                                                                         else
                                                                                         {
-                                                                                            if (Strings.InStr(c, "Kapı", CompareMethod.Binary) > 0)
+                                                                                            if (Strings.InStr(text, "Kapı", CompareMethod.Binary) > 0)
                                                                                             {
-                                                                                                x = true;
-                                                                                                result = x;
+                                                                                                found = true;
+                                                                                                result = found;
                                                                                             }
                                                                                             else
                                                                                             {
-                                                                                                if (Strings.InStr(c, "Gömme", CompareMethod.Binary) > 0)
+                                                                                                if (Strings.InStr(text, "Gömme", CompareMethod.Binary) > 0)
                                                                                                 {
-                                                                                                    x = true;
-                                                                                                    result = x;
+                                                                                                    found = true;
+                                                                                                    result = found;
                                                                                                 }
                                                                                                 else
                                                                                                 {
-                                                                                                    if (Strings.InStr(c, "Giriş", CompareMethod.Binary) > 0)
+                                                                                                    if (Strings.InStr(text, "Giriş", CompareMethod.Binary) > 0)
                                                                                                     {
-                                                                                                        x = true;
-                                                                                                        result = x;
+                                                                                                        found = true;
+                                                                                                        result = found;
                                                                                                     }
                                                                                                     else
                                                                                                     {
-                                                                                                        if (Strings.InStr(c, "Karyola", CompareMethod.Binary) > 0)
+                                                                                                        if (Strings.InStr(text, "Karyola", CompareMethod.Binary) > 0)
                                                                                                         {
-                                                                                                            x = true;
-                                                                                                            result = x;
+                                                                                                            found = true;
+                                                                                                            result = found;
                                                                                                         }
                                                                                                         else
                                                                                                         {
-                                                                                                            if (Strings.InStr(c, "Komidin", CompareMethod.Binary) > 0)
+                                                                                                            if (Strings.InStr(text, "Komidin", CompareMethod.Binary) > 0)
                                                                                                             {
-                                                                                                                x = true;
-                                                                                                                result = x;
+                                                                                                                found = true;
+                                                                                                                result = found;
                                                                                                             }
                                                                                                             else
                                                                                                             {
-                                                                                                                if (Strings.InStr(c, "Kanepe", CompareMethod.Binary) > 0)
+                                                                                                                if (Strings.InStr(text, "Kanepe", CompareMethod.Binary) > 0)
                                                                                                                 {
-                                                                                                                    x = true;
-                                                                                                                    result = x;
+                                                                                                                    found = true;
+                                                                                                                    result = found;
                                                                                                                 }
                                                                                                                 else
                                                                                                                 {
-                                                                                                                    if (Strings.InStr(c, "Konsol", CompareMethod.Binary) > 0)
+                                                                                                                    if (Strings.InStr(text, "Konsol", CompareMethod.Binary) > 0)
                                                                                                                     {
-                                                                                                                        x = true;
-                                                                                                                        result = x;
+                                                                                                                        found = true;
+                                                                                                                        result = found;
                                                                                                                     }
                                                                                                                     else
                                                                                                                     {
-                                                                                                                        if (Strings.InStr(c, "Panel", CompareMethod.Binary) > 0)
+                                                                                                                        if (Strings.InStr(text, "Panel", CompareMethod.Binary) > 0)
                                                                                                                         {
-                                                                                                                            x = true;
-                                                                                                                            result = x;
+                                                                                                                            found = true;
+                                                                                                                            result = found;
                                                                                                                         }
                                                                                                                         else
                                                                                                                         {
-                                                                                                                            if (Strings.InStr(c, StringTable.StringTable.e6FBeOXFMA(918), CompareMethod.Binary) > 0)
+                                                                                                                            if (Strings.InStr(text, StringTable.StringTable.e6FBeOXFMA(918), CompareMethod.Binary) > 0)
                                                                                                                             {
-                                                                                                                                x = true;
-                                                                                                                                result = x;
+                                                                                                                                found = true;
+                                                                                                                                result = found;
                                                                                                                             }
                                                                                                                             else
                                                                                                                             {
-                                                                                                                                // When e is true, the search stops here and the last
+                                                                                                                                // When stopEarly is true, the search stops here and the last
                                                                                                                                 // three keywords are never checked. Those keywords
-                                                                                                                                // are only tested when e is false.
-                                                                                                                                if (e)
+                                                                                                                                // are only tested when stopEarly is false.
+                                                                                                                                if (stopEarly)
                                                                                                                                 {
-                                                                                                                                    result = x;
+                                                                                                                                    result = found;
                                                                                                                                 }
                                                                                                                                 else
                                                                                                                                 {
-                                                                                                                                    if (Strings.InStr(c, "Çerçeve", CompareMethod.Binary) > 0)
+                                                                                                                                    if (Strings.InStr(text, "Çerçeve", CompareMethod.Binary) > 0)
                                                                                                                                     {
-                                                                                                                                        x = true;
-                                                                                                                                        result = x;
+                                                                                                                                        found = true;
+                                                                                                                                        result = found;
                                                                                                                                     }
                                                                                                                                     else
                                                                                                                                     {
-                                                                                                                                        if (Strings.InStr(c, "Pencere", CompareMethod.Binary) > 0)
+                                                                                                                                        if (Strings.InStr(text, "Pencere", CompareMethod.Binary) > 0)
                                                                                                                                         {
-                                                                                                                                            x = true;
-                                                                                                                                            result = x;
+                                                                                                                                            found = true;
+                                                                                                                                            result = found;
                                                                                                                                         }
                                                                                                                                         else
                                                                                                                                         {
-                                                                                                                                            if (Strings.InStr(c, "Top Sürme", CompareMethod.Binary) > 0)
+                                                                                                                                            if (Strings.InStr(text, "Top Sürme", CompareMethod.Binary) > 0)
                                                                                                                                             {
-                                                                                                                                                x = true;
-                                                                                                                                                result = x;
+                                                                                                                                                found = true;
+                                                                                                                                                result = found;
                                                                                                                                             }
                                                                                                                                             else
                                                                                                                                             {
-                                                                                                                                                result = x;
+                                                                                                                                                result = found;
                                                                                                                                             }
                                                                                                                                         }
                                                                                                                                     }
@@ -460,11 +460,11 @@ namespace AppShell
             catch (Exception ex)
             {
                 // If an error occurs, it is shown in a message box and the method returns the
-                // value of x at that moment, which is false unless a match was already set.
+                // value of found at that moment, which is false unless a match was already set.
                 ProjectData.SetProjectError(ex);
                 Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, "Hata");
                 ProjectData.ClearProjectError();
-                result = x;
+                result = found;
             }
             return result;
         }
@@ -552,14 +552,14 @@ namespace AppShell
         /// UseShellExecute lets the file open in the program registered for its type, not only in
         /// executables. The window style is a request to open maximised.
         /// </summary>
-        public static void OpenFileExternally(string c)
+        public static void OpenFileExternally(string filePath)
         {
 
             try
             {
                 Process process = new Process();
                 ProcessStartInfo processStartInfo = new ProcessStartInfo();
-                processStartInfo.FileName = c;
+                processStartInfo.FileName = filePath;
                 
                 processStartInfo.UseShellExecute = true;
                 processStartInfo.WindowStyle = ProcessWindowStyle.Maximized;

@@ -220,12 +220,12 @@ namespace CuboidModels
         /// Sums sizes and padding in place; used to grow one box by another, so the argument must
         /// not be null.
         /// </summary>
-        public void Add(Cuboid c)
+        public void Add(Cuboid other)
         {
-            this.xLength += c.xLength;
-            this.yHeight += c.yHeight;
-            this.zDepth += c.zDepth;
-            this.padding += c.padding;
+            this.xLength += other.xLength;
+            this.yHeight += other.yHeight;
+            this.zDepth += other.zDepth;
+            this.padding += other.padding;
         }
 
         public override string ToString()
@@ -238,10 +238,10 @@ namespace CuboidModels
             return this.xLength + " X " + this.zDepth + " X " + this.yHeight;
         }
 
-        public bool Equals(Cuboid c)
+        public bool Equals(Cuboid other)
         {
             bool result;
-            if (c == null)
+            if (other == null)
             {
                 result = false;
             }
@@ -252,94 +252,94 @@ namespace CuboidModels
                     case 1:
                         // Mode 1 tries all six orientations of the other box; true if any one lies
                         // inside this box within margin and tolerance on every axis.
-                        result = (this.Fits(c.xLength, c.yHeight, c.zDepth) || this.Fits(c.yHeight, c.xLength, c.zDepth) || this.Fits(c.zDepth, c.yHeight, c.xLength) || this.Fits(c.xLength, c.zDepth, c.yHeight) || this.Fits(c.zDepth, c.xLength, c.yHeight) || this.Fits(c.yHeight, c.zDepth, c.xLength));
+                        result = (this.Fits(other.xLength, other.yHeight, other.zDepth) || this.Fits(other.yHeight, other.xLength, other.zDepth) || this.Fits(other.zDepth, other.yHeight, other.xLength) || this.Fits(other.xLength, other.zDepth, other.yHeight) || this.Fits(other.zDepth, other.xLength, other.yHeight) || this.Fits(other.yHeight, other.zDepth, other.xLength));
                         break;
                     case 2:
-                        result = this.MatchesXY(c.xLength, c.yHeight);
+                        result = this.MatchesXY(other.xLength, other.yHeight);
                         break;
                     case 3:
-                        result = this.MatchesXY(c.yHeight, c.xLength);
+                        result = this.MatchesXY(other.yHeight, other.xLength);
                         break;
                     case 4:
-                        result = this.MatchesXZ(c.xLength, c.zDepth);
+                        result = this.MatchesXZ(other.xLength, other.zDepth);
                         break;
                     case 5:
-                        result = this.MatchesXZ(c.zDepth, c.xLength);
+                        result = this.MatchesXZ(other.zDepth, other.xLength);
                         break;
                     case 6:
-                        result = this.MatchesYZ(c.yHeight, c.zDepth);
+                        result = this.MatchesYZ(other.yHeight, other.zDepth);
                         break;
                     case 7:
-                        result = this.MatchesYZ(c.zDepth, c.yHeight);
+                        result = this.MatchesYZ(other.zDepth, other.yHeight);
                         break;
                     case 8:
                         // Modes 8 to 10 test one axis only, against a single margin rather than
                         // the double margin used by Fits and the Matches methods.
-                        result = (Math.Ceiling((double)(this.xLength - (c.xLength + this.padding))) == (double)(Cuboid.margin + Cuboid.xTolerance));
+                        result = (Math.Ceiling((double)(this.xLength - (other.xLength + this.padding))) == (double)(Cuboid.margin + Cuboid.xTolerance));
                         break;
                     case 9:
-                        result = (Math.Ceiling((double)(this.yHeight - (c.yHeight + this.padding))) == (double)(Cuboid.margin + Cuboid.yTolerance));
+                        result = (Math.Ceiling((double)(this.yHeight - (other.yHeight + this.padding))) == (double)(Cuboid.margin + Cuboid.yTolerance));
                         break;
                     case 10:
-                        result = (Math.Ceiling((double)(this.zDepth - (c.zDepth + this.padding))) == (double)(Cuboid.margin + Cuboid.zTolerance));
+                        result = (Math.Ceiling((double)(this.zDepth - (other.zDepth + this.padding))) == (double)(Cuboid.margin + Cuboid.zTolerance));
                         break;
                     default:
                         // Default mode is exact match on all three sizes plus the multi-depth
                         // count; padding, colour and flags are ignored.
-                        result = (this.multiDepthBox == c.multiDepthBox && this.xLength == c.xLength && this.zDepth == c.zDepth && this.yHeight == c.yHeight);
+                        result = (this.multiDepthBox == other.multiDepthBox && this.xLength == other.xLength && this.zDepth == other.zDepth && this.yHeight == other.yHeight);
                         break;
                 }
             }
             return result;
         }
 
-        public bool Fits(float c, float e, float x)
+        public bool Fits(float length, float height, float depth)
         {
             // The gap on each axis must lie in [2*margin, 2*margin + tolerance]. Example: margin
-            // 1, xTolerance 3, xLength 20, c 15, padding 0 gives gap 5, which fails since 5 > 5 is
-            // false only at 5; gap 6 would fail.
-            float num = this.xLength - (c + this.padding);
-            float num2 = this.yHeight - (e + this.padding);
-            float num3 = this.zDepth - (x + this.padding);
+            // 1, xTolerance 3, xLength 20, length 15, padding 0 gives gap 5, which passes since it
+            // lies in [2, 5]; gap 6 would fail.
+            float num = this.xLength - (length + this.padding);
+            float num2 = this.yHeight - (height + this.padding);
+            float num3 = this.zDepth - (depth + this.padding);
             return (num >= 2f * Cuboid.margin && num <= 2f * Cuboid.margin + Cuboid.xTolerance) && (num2 >= 2f * Cuboid.margin && num2 <= 2f * Cuboid.margin + Cuboid.yTolerance && num3 >= 2f * Cuboid.margin && num3 <= 2f * Cuboid.margin + Cuboid.zTolerance);
         }
 
-        public bool MatchesXY(float c, float e)
+        public bool MatchesXY(float length, float height)
         {
             // Gaps are rounded up before an exact compare, so with margin 1 and xTolerance 2 a gap
             // of 3.2 rounds to 4 and matches, while a gap of exactly 3 does not.
-            float num = this.xLength - (c + this.padding);
-            float num2 = this.yHeight - (e + this.padding);
+            float num = this.xLength - (length + this.padding);
+            float num2 = this.yHeight - (height + this.padding);
             return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.yTolerance);
         }
 
-        public bool MatchesXZ(float c, float e)
+        public bool MatchesXZ(float length, float depth)
         {
-            float num = this.xLength - (c + this.padding);
-            float num2 = this.zDepth - (e + this.padding);
+            float num = this.xLength - (length + this.padding);
+            float num2 = this.zDepth - (depth + this.padding);
             return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
         }
 
-        public bool MatchesYZ(float c, float e)
+        public bool MatchesYZ(float height, float depth)
         {
-            float num = this.yHeight - (c + this.padding);
-            float num2 = this.zDepth - (e + this.padding);
+            float num = this.yHeight - (height + this.padding);
+            float num2 = this.zDepth - (depth + this.padding);
             return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.yTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
         }
 
         /// <summary>
         /// Delegates to the mode-dependent Equals, so object equality follows comparisonMode too.
         /// </summary>
-        public override bool Equals(object c)
+        public override bool Equals(object obj)
         {
             bool result;
-            if (c == null)
+            if (obj == null)
             {
                 result = false;
             }
             else
             {
-                Cuboid cuboido = c as Cuboid;
+                Cuboid cuboido = obj as Cuboid;
                 bool flag = cuboido != null;
                 if (flag)
                 {
@@ -367,12 +367,12 @@ namespace CuboidModels
             return this.multiDepthBox ^ this.xLength.GetHashCode() ^ this.yHeight.GetHashCode() * 31 ^ this.zDepth.GetHashCode() * 961;
         }
 
-        private void OnPropertyChanged(string c)
+        private void OnPropertyChanged(string propertyName)
         {
             bool flag = this.PropertyChanged != null;
             if (flag)
             {
-                this.PropertyChanged(this, new PropertyChangedEventArgs(c));
+                this.PropertyChanged(this, new PropertyChangedEventArgs(propertyName));
             }
         }
 
@@ -380,9 +380,9 @@ namespace CuboidModels
         /// Orders by the sum of the three sizes, so boxes of different shape with equal sums
         /// compare as 0; a null argument throws.
         /// </summary>
-        public int CompareTo(Cuboid c)
+        public int CompareTo(Cuboid other)
         {
-            return (this.xLength + this.zDepth + this.yHeight).CompareTo(c.xLength + c.zDepth + c.yHeight);
+            return (this.xLength + this.zDepth + this.yHeight).CompareTo(other.xLength + other.zDepth + other.yHeight);
         }
 
         public static int comparisonMode;
