@@ -318,22 +318,22 @@ public class ClsFieldParser
             {
                 if (Condition)
                 {
-                    result = Fieldname + " = " + Conversions.ToString(1);
+                    result = Fieldname + " = 1";
                 }
                 else
                 {
-                    result = Fieldname + " = " + Conversions.ToString(0);
+                    result = Fieldname + " = 0";
                 }
             }
             else
             {
                 if (Condition)
                 {
-                    result = Fieldname + " != " + Conversions.ToString(1);
+                    result = Fieldname + " != 1";
                 }
                 else
                 {
-                    result = Fieldname + " != " + Conversions.ToString(0);
+                    result = Fieldname + " != 0";
                 }
             }
         }
@@ -413,7 +413,6 @@ public class ClsFieldParser
     public static string datediffformat(DateInterval interval, string dateField1, string dateField2)
     {
         string result = null;
-        string result2;
         if (!(ReportHelpers.elapsedTicks == 3L || ReportHelpers.processedCount == 4L))
         {
             switch (interval)
@@ -469,7 +468,6 @@ public class ClsFieldParser
             }
         }
 
-        result2 = result;
-        return result2;
+        return result;
     }
 }

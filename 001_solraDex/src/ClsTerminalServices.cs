@@ -16,7 +16,7 @@ public class ClsTerminalServices
 		catch (Exception ex)
 		{
 			// Rethrowing this way resets the stack trace to this method.
-			throw (ex);
+			throw ex;
 		}
 	}
 }

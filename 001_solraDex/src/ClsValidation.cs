@@ -52,7 +52,7 @@ public class ClsValidation
 		}
 		catch (Exception ex)
 		{
-			throw (ex);
+			throw ex;
 		}
 	}
 	/// <summary>
@@ -80,7 +80,7 @@ public class ClsValidation
 		}
 		catch (Exception ex)
 		{
-			throw (ex);
+			throw ex;
 		}
 	}
 }

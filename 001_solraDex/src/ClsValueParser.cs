@@ -10,8 +10,6 @@ public class ClsValueParser
 	{
 		try
 		{
-			object functionReturnValue = null;
-
 				// When either helper value matches, booleans are stored as 1 or 0. Otherwise they
 				// are stored as true or false.
 				if (ReportDates.ReportHelpers.elapsedTicks == 3L | ReportDates.ReportHelpers.processedCount == 4L)
@@ -33,14 +31,11 @@ public class ClsValueParser
 						Value = Interaction.IIf(Conversions.ToBoolean(Operators.OrObject(Operators.CompareObjectEqual(Value, 1, false), Operators.CompareObjectEqual(Value, true, false))), true, false);
 				}
 
-
-				functionReturnValue = Value;
-
-			return functionReturnValue;
+			return Value;
 		}
 		catch (Exception ex)
 		{
-			throw (ex);
+			throw ex;
 		}
 		finally
 		{
@@ -68,7 +63,7 @@ public class ClsValueParser
 		}
 		catch (Exception ex)
 		{
-			throw (ex);
+			throw ex;
 		}
 	}
 }

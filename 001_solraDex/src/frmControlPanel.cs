@@ -794,7 +794,7 @@ public class frmControlPanel : Form
 		try
 		{
 			string strParentFolderSaveLocation = txtFolderPath.Text;
-			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET ParentFolder = '" + strParentFolderSaveLocation.Replace("'", "''") + "' WHERE CPId=" + Conversions.ToString(3));
+			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET ParentFolder = '" + strParentFolderSaveLocation.Replace("'", "''") + "' WHERE CPId=3");
 			AppShell.AppStartup2.SetSerialNumber(strParentFolderSaveLocation);
 			Interaction.MsgBox("Data Saved successfully.", Microsoft.VisualBasic.MsgBoxStyle.Information, "IRRPOS");
 		}
@@ -809,8 +809,8 @@ public class frmControlPanel : Form
 	{
 		try
 		{
-			string strBackupPasswordSaveLocation = txtBackupPassword.Text;
-			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET BackupPassword = '" + strBackupPasswordSaveLocation.Replace("'", "''") + "'");
+			string strBackupPassword = txtBackupPassword.Text;
+			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET BackupPassword = '" + strBackupPassword.Replace("'", "''") + "'");
 			Interaction.MsgBox("Data Saved successfully.", Microsoft.VisualBasic.MsgBoxStyle.Information, "IRRPOS");
 		}
 		catch (Exception ex)
@@ -853,7 +853,7 @@ public class frmControlPanel : Form
 	{
 		try
 		{
-			string strParentFolder = Conversions.ToString(clsDataStore.Access.GetSingleValue("SELECT " + ClsFieldParser.FieldIsNull("ParentFolder", "") + " AS ParentFolder FROM ControlPanel WHERE CPId=" + Conversions.ToString(3)));
+			string strParentFolder = Conversions.ToString(clsDataStore.Access.GetSingleValue("SELECT " + ClsFieldParser.FieldIsNull("ParentFolder", "") + " AS ParentFolder FROM ControlPanel WHERE CPId=3"));
 			txtFolderPath.Text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(strParentFolder), "", strParentFolder));
 		}
 		catch (Exception ex)

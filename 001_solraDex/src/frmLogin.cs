@@ -477,15 +477,11 @@ public class frmLogin : Form
 	private void StartInternetExpression(string Link)
 	{
 		try {
-			Process p = new Process();
 			ProcessStartInfo PS = new ProcessStartInfo();
 			PS.FileName = Link;
 			PS.UseShellExecute = true;
 			PS.WindowStyle = ProcessWindowStyle.Maximized;
-			p.StartInfo = PS;
 			Process.Start(PS)?.Dispose();
-			p.Dispose();
-			PS = null;
 		} catch (Exception ex) {
 			ProjectData.SetProjectError(ex);
 			Interaction.MsgBox(ex.Message, Constants.vbCritical, "Error...");

@@ -557,18 +557,13 @@ namespace AppShell
 
             try
             {
-                Process process = new Process();
                 ProcessStartInfo processStartInfo = new ProcessStartInfo();
                 processStartInfo.FileName = filePath;
                 
                 processStartInfo.UseShellExecute = true;
                 processStartInfo.WindowStyle = ProcessWindowStyle.Maximized;
-                process.StartInfo = processStartInfo;
-                // The static Start call ignores the process object, so that object is created only
-                // to be disposed, as is the process that Start returns.
+                // The process that Start returns is disposed at once.
                 Process.Start(processStartInfo)?.Dispose();
-                process.Dispose();
-                processStartInfo = null;
             }
             catch (Exception ex)
             {
@@ -588,7 +583,7 @@ namespace AppShell
             {
                 // The query text is built from string-table pieces ending in the number 3. It
                 // differs from the currency query only in its middle piece and its final number.
-                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1370) + Conversions.ToString(3)));
+                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1370) + "3"));
                 // Conversions.ToString already turns DBNull into an empty string, so when this
                 // check runs, A_ is always a string.
                 string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
@@ -609,7 +604,7 @@ namespace AppShell
         {
             try
             {
-                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1454) + Conversions.ToString(2)));
+                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1454) + "2"));
                 string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
                 AppStartup2.Currency = text;
             }

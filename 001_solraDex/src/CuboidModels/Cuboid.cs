@@ -203,17 +203,11 @@ namespace CuboidModels
         /// </summary>
         public Cuboid GetOriginal()
         {
-            bool flag = this.original == null;
-            Cuboid result;
-            if (flag)
+            if (this.original == null)
             {
-                result = this;
+                return this;
             }
-            else
-            {
-                result = this.original;
-            }
-            return result;
+            return this.original;
         }
 
         /// <summary>
@@ -275,13 +269,13 @@ namespace CuboidModels
                     case 8:
                         // Modes 8 to 10 test one axis only, against a single margin rather than
                         // the double margin used by Fits and the Matches methods.
-                        result = (Math.Ceiling((double)(this.xLength - (other.xLength + this.padding))) == (double)(Cuboid.margin + Cuboid.xTolerance));
+                        result = (Math.Ceiling(this.xLength - (other.xLength + this.padding)) == Cuboid.margin + Cuboid.xTolerance);
                         break;
                     case 9:
-                        result = (Math.Ceiling((double)(this.yHeight - (other.yHeight + this.padding))) == (double)(Cuboid.margin + Cuboid.yTolerance));
+                        result = (Math.Ceiling(this.yHeight - (other.yHeight + this.padding)) == Cuboid.margin + Cuboid.yTolerance);
                         break;
                     case 10:
-                        result = (Math.Ceiling((double)(this.zDepth - (other.zDepth + this.padding))) == (double)(Cuboid.margin + Cuboid.zTolerance));
+                        result = (Math.Ceiling(this.zDepth - (other.zDepth + this.padding)) == Cuboid.margin + Cuboid.zTolerance);
                         break;
                     default:
                         // Default mode is exact match on all three sizes plus the multi-depth
@@ -298,33 +292,33 @@ namespace CuboidModels
             // The gap on each axis must lie in [2*margin, 2*margin + tolerance]. Example: margin
             // 1, xTolerance 3, xLength 20, length 15, padding 0 gives gap 5, which passes since it
             // lies in [2, 5]; gap 6 would fail.
-            float num = this.xLength - (length + this.padding);
-            float num2 = this.yHeight - (height + this.padding);
-            float num3 = this.zDepth - (depth + this.padding);
-            return (num >= 2f * Cuboid.margin && num <= 2f * Cuboid.margin + Cuboid.xTolerance) && (num2 >= 2f * Cuboid.margin && num2 <= 2f * Cuboid.margin + Cuboid.yTolerance && num3 >= 2f * Cuboid.margin && num3 <= 2f * Cuboid.margin + Cuboid.zTolerance);
+            float xGap = this.xLength - (length + this.padding);
+            float yGap = this.yHeight - (height + this.padding);
+            float zGap = this.zDepth - (depth + this.padding);
+            return (xGap >= 2f * Cuboid.margin && xGap <= 2f * Cuboid.margin + Cuboid.xTolerance) && (yGap >= 2f * Cuboid.margin && yGap <= 2f * Cuboid.margin + Cuboid.yTolerance && zGap >= 2f * Cuboid.margin && zGap <= 2f * Cuboid.margin + Cuboid.zTolerance);
         }
 
         public bool MatchesXY(float length, float height)
         {
             // Gaps are rounded up before an exact compare, so with margin 1 and xTolerance 2 a gap
             // of 3.2 rounds to 4 and matches, while a gap of exactly 3 does not.
-            float num = this.xLength - (length + this.padding);
-            float num2 = this.yHeight - (height + this.padding);
-            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.yTolerance);
+            float xGap = this.xLength - (length + this.padding);
+            float yGap = this.yHeight - (height + this.padding);
+            return Math.Ceiling(xGap) == 2f * Cuboid.margin + Cuboid.xTolerance && Math.Ceiling(yGap) == 2f * Cuboid.margin + Cuboid.yTolerance;
         }
 
         public bool MatchesXZ(float length, float depth)
         {
-            float num = this.xLength - (length + this.padding);
-            float num2 = this.zDepth - (depth + this.padding);
-            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.xTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
+            float xGap = this.xLength - (length + this.padding);
+            float zGap = this.zDepth - (depth + this.padding);
+            return Math.Ceiling(xGap) == 2f * Cuboid.margin + Cuboid.xTolerance && Math.Ceiling(zGap) == 2f * Cuboid.margin + Cuboid.zTolerance;
         }
 
         public bool MatchesYZ(float height, float depth)
         {
-            float num = this.yHeight - (height + this.padding);
-            float num2 = this.zDepth - (depth + this.padding);
-            return Math.Ceiling((double)num) == (double)(2f * Cuboid.margin + Cuboid.yTolerance) && Math.Ceiling((double)num2) == (double)(2f * Cuboid.margin + Cuboid.zTolerance);
+            float yGap = this.yHeight - (height + this.padding);
+            float zGap = this.zDepth - (depth + this.padding);
+            return Math.Ceiling(yGap) == 2f * Cuboid.margin + Cuboid.yTolerance && Math.Ceiling(zGap) == 2f * Cuboid.margin + Cuboid.zTolerance;
         }
 
         /// <summary>
@@ -339,11 +333,10 @@ namespace CuboidModels
             }
             else
             {
-                Cuboid cuboido = obj as Cuboid;
-                bool flag = cuboido != null;
-                if (flag)
+                Cuboid other = obj as Cuboid;
+                if (other != null)
                 {
-                    result = this.Equals(cuboido);
+                    result = this.Equals(other);
                 }
                 else
                 {
@@ -369,8 +362,7 @@ namespace CuboidModels
 
         private void OnPropertyChanged(string propertyName)
         {
-            bool flag = this.PropertyChanged != null;
-            if (flag)
+            if (this.PropertyChanged != null)
             {
                 this.PropertyChanged(this, new PropertyChangedEventArgs(propertyName));
             }

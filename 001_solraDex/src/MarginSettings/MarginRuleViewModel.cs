@@ -30,13 +30,13 @@ namespace MarginSettings
         #endregion Operators
         public MarginRuleViewModel()
         {
-                        // Throws out of the constructor if the stored text cannot be deserialized;
-                        // nothing here catches it.
-                        Configuration shelf1 = Configuration.Deserialize(ConfigurationText);
+            // Throws out of the constructor if the stored text cannot be deserialized; nothing here
+            // catches it.
+            Configuration configuration = Configuration.Deserialize(ConfigurationText);
             MarginRules = new ObservableCollection<MarginRule>();
             // Rules are copied one by one so later edits to the collection do not touch the
             // deserialized configuration's list.
-            foreach (MarginRule mr in shelf1.MarginRules)
+            foreach (MarginRule mr in configuration.MarginRules)
             {
                 MarginRules.Add(mr);
             }

@@ -62,8 +62,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -80,8 +79,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				throw ex2;
+				throw ex;
 			}
 		}
 
@@ -97,8 +95,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -117,8 +114,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 				return MaxValue;
 			}
@@ -171,8 +167,7 @@ namespace ReportDates
 				// WeekDay runs 0 to 6 and the range always starts on a Sunday. On a Wednesday, for
 				// example, Weekday is 4, the start is today minus 3 days, and the end is the
 				// following Saturday.
-				long num = Microsoft.VisualBasic.DateAndTime.Weekday(Microsoft.VisualBasic.DateAndTime.Today, FirstDayOfWeek.Sunday);
-				long WeekDay = checked(num - 1);
+				long WeekDay = checked(Microsoft.VisualBasic.DateAndTime.Weekday(Microsoft.VisualBasic.DateAndTime.Today, FirstDayOfWeek.Sunday) - 1);
 				dtStartDate = Microsoft.VisualBasic.DateAndTime.Today.AddDays(checked(0 - WeekDay));
 				dtEndDate = dtStartDate.AddDays(6.0);
 			}
@@ -181,8 +176,7 @@ namespace ReportDates
 				// If anything fails, the message is shown and the ref arguments keep whatever
 				// values the caller passed in, as in the other range methods.
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -193,8 +187,7 @@ namespace ReportDates
 			{
 				try
 				{
-					long num2 = Microsoft.VisualBasic.DateAndTime.Weekday(Microsoft.VisualBasic.DateAndTime.Today, FirstDayOfWeek.Sunday);
-					long WeekDay = num2 - 1;
+					long WeekDay = Microsoft.VisualBasic.DateAndTime.Weekday(Microsoft.VisualBasic.DateAndTime.Today, FirstDayOfWeek.Sunday) - 1;
 					// This finds the Sunday of the current week, then steps back 7 days. Called on
 					// a Wednesday, it gives the Sunday ten days back through the Saturday four
 					// days back.
@@ -204,8 +197,7 @@ namespace ReportDates
 				catch (Exception ex)
 				{
 					ProjectData.SetProjectError(ex);
-					Exception ex2 = ex;
-					Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+					Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 					ProjectData.ClearProjectError();
 				}
 			}
@@ -229,8 +221,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -251,8 +242,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -268,8 +258,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -287,8 +276,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -309,8 +297,7 @@ namespace ReportDates
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -322,17 +309,16 @@ namespace ReportDates
 				// This works like the three-month range but goes six months back, crossing the
 				// year boundary when needed. From 15 May, for example, the range is 1 November of
 				// the year before to 15 May.
-				DateTime PreMonth3 = Microsoft.VisualBasic.DateAndTime.Today.AddMonths(-6);
-				long Month = PreMonth3.Month;
-				long Year = PreMonth3.Year;
+				DateTime PreMonth6 = Microsoft.VisualBasic.DateAndTime.Today.AddMonths(-6);
+				long Month = PreMonth6.Month;
+				long Year = PreMonth6.Year;
 				dtStartDate = Conversions.ToDate(Conversions.ToString(Year) + "-" + Conversions.ToString(Month) + "-1");
 				dtEndDate = Microsoft.VisualBasic.DateAndTime.Today;
 			}
 			catch (Exception ex)
 			{
 				ProjectData.SetProjectError(ex);
-				Exception ex2 = ex;
-				Interaction.MsgBox(ex2.Message, MsgBoxStyle.Critical, MessageCaption);
+				Interaction.MsgBox(ex.Message, MsgBoxStyle.Critical, MessageCaption);
 				ProjectData.ClearProjectError();
 			}
 		}

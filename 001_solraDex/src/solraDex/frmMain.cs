@@ -246,27 +246,21 @@ namespace solraDex
 
         /// <summary>
         /// With UseShellExecute the file opens in whatever program Windows associates with its
-        /// type, so WhatFile can be a document rather than an executable. The Process object
-        /// assigned StartInfo is only disposed, and the static Process.Start does the launch; the
-        /// process it returns is disposed too.
+        /// type, so WhatFile can be a document rather than an executable. The process that
+        /// Process.Start returns is disposed at once.
         /// </summary>
         private void ShellExecute(string WhatFile)
         {
             try
             {
-                var LOpen = new System.Diagnostics.Process();
                 System.Diagnostics.ProcessStartInfo StartIt = new System.Diagnostics.ProcessStartInfo();
 
                 StartIt.FileName = WhatFile;
                 // Let windows open this file
                 StartIt.UseShellExecute = true;
                 StartIt.WindowStyle = System.Diagnostics.ProcessWindowStyle.Maximized;
-                LOpen.StartInfo = StartIt;
 
                 System.Diagnostics.Process.Start(StartIt)?.Dispose();
-
-                LOpen.Dispose();
-                StartIt = null;
             }
             catch (Exception ex)
             {
@@ -386,14 +380,14 @@ namespace solraDex
 
                     // Filelocation row ID 3 holds the backup folder. ISVALID marks it as set, and
                     // Val stores the path.
-                    string strrrt = ClsValueParser.BooleanValue(true) + "";
+                    string isValid = ClsValueParser.BooleanValue(true) + "";
                     clsDataStore.Access.UpdateStatement("Update Filelocation set ISVALID = "
-                     + strrrt + " where ID = " + Conversions.ToString(3));
+                     + isValid + " where ID = 3");
 
                     // Single quotes are doubled so that a folder name containing an apostrophe
                     // does not break the SQL string literal.
                     clsDataStore.Access.UpdateStatement("Update Filelocation set Val = '" + BackupPath.Replace("'", "''")
-                     + "' where ID = " + Conversions.ToString(3));
+                     + "' where ID = 3");
                     AppStartup2.SetSerialNumber(BackupPath);
                     BackupDatabase(BackupPath);
                 }
@@ -550,19 +544,16 @@ namespace solraDex
             {
                 this.Height = Screen.PrimaryScreen.Bounds.Height;
                 this.Width = Screen.PrimaryScreen.Bounds.Width;
-                System.Collections.IEnumerator Ctrl = null;
-                System.Windows.Forms.Control Ctrl2 = null;
-                Ctrl = this.Controls.GetEnumerator();
-                while (Ctrl.MoveNext())
+                System.Collections.IEnumerator controls = this.Controls.GetEnumerator();
+                while (controls.MoveNext())
                 {
-                    Ctrl2 = (System.Windows.Forms.Control)Ctrl.Current;
-                    if (Ctrl2 is System.Windows.Forms.MdiClient)
+                    System.Windows.Forms.Control control = (System.Windows.Forms.Control)controls.Current;
+                    if (control is System.Windows.Forms.MdiClient)
                     {
-                        Ctrl2.BackColor = System.Drawing.Color.White;
+                        control.BackColor = System.Drawing.Color.White;
                         break;
                     }
                 }
-                Ctrl2 = null;
                 // Starts the 5-minute licence check.
                 this.Timer1.Enabled = true;
                 this.Text = "HEAD OFFICE BILLING AND ACCOUNTING SOFTWARE - VERSION : " 

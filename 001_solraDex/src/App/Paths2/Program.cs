@@ -5,17 +5,16 @@ namespace App.Paths2
 {
     static class PathResolver
     {
-       /// <summary>
-       /// Resolved once, when the type is first used, to the folder holding the running assembly.
-       /// </summary>
-       public static  string BaseDirectory = @System.IO.Path.GetDirectoryName(
+        /// <summary>
+        /// Resolved once, when the type is first used, to the folder holding the running assembly.
+        /// </summary>
+        public static string BaseDirectory = System.IO.Path.GetDirectoryName(
                 System.Reflection.Assembly.GetExecutingAssembly().Location);
         public static string DefaultPath = @"\all";
         public static string BuildPath()
         {
             // The settings file always sits beside the executable.
-            return "" + BaseDirectory + @"\isimfile.xml";
-
+            return BaseDirectory + @"\isimfile.xml";
         }
         public static string GetMessage()
         {
