@@ -795,7 +795,7 @@ public class frmControlPanel : Form
 		{
 			string strParentFolderSaveLocation = txtFolderPath.Text;
 			clsDataStore.Access.UpdateStatement("UPDATE ControlPanel SET ParentFolder = '" + strParentFolderSaveLocation.Replace("'", "''") + "' WHERE CPId=3");
-			AppShell.AppStartup2.SetSerialNumber(strParentFolderSaveLocation);
+			AppShell.AppStartup2.SetBackupFolder(strParentFolderSaveLocation);
 			Interaction.MsgBox("Data Saved successfully.", Microsoft.VisualBasic.MsgBoxStyle.Information, "IRRPOS");
 		}
 		catch (Exception ex)

@@ -524,7 +524,7 @@ public class frmLogin : Form
 				} else if (ReportHelpers.TimeOffset == -1L) {
 					AppStartup2.ShowMainFormFor(AppStartup2.StartupMode.LoginSuccessforAdministration);
 					pzw_TransactionMenu();
-					AppStartup2.LoadSerialNumber();
+					AppStartup2.LoadBackupFolder();
 					AppStartup2.LoadCurrency();
 				} else {
 					if (Strings.Len(Productnamex) == 0) {
@@ -646,7 +646,7 @@ public class frmLogin : Form
 			} else {
 				AppStartup2.ShowMainFormFor(AppStartup2.StartupMode.LoginSuccessforAdministration);
 				pzw_TransactionMenu();
-				AppStartup2.LoadSerialNumber();
+				AppStartup2.LoadBackupFolder();
 				AppStartup2.LoadCurrency();
 			}
 		} catch (Exception ex) {

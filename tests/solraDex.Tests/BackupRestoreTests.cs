@@ -39,7 +39,7 @@ public class BackupRestoreTests
     public void BackupIntoTheStoredFolderZipsBothFolders()
     {
         string folder = NewFolder();
-        AppStartup2.SetSerialNumber(folder);
+        AppStartup2.SetBackupFolder(folder);
         using (Dialogs dialogs = new Dialogs())
         {
             bool result;
@@ -58,7 +58,7 @@ public class BackupRestoreTests
     public void MissingFolderIsChosenAndSavedBeforeTheBackup()
     {
         string folder = NewFolder();
-        AppStartup2.SetSerialNumber(Path.Combine(folder, "gone"));
+        AppStartup2.SetBackupFolder(Path.Combine(folder, "gone"));
         using (Dialogs dialogs = new Dialogs(DialogResult.Yes))
         {
             dialogs.Pick(folder);
@@ -67,7 +67,7 @@ public class BackupRestoreTests
             Assert.False(result);
             Assert.Equal(folder, clsDataStore.Access.GetSingleValue("select Val from Filelocation where ID = 3"));
             Assert.Equal(1L, clsDataStore.Access.GetSingleValue("select ISVALID from Filelocation where ID = 3"));
-            Assert.Equal(folder, AppStartup2.GetSerialNumber());
+            Assert.Equal(folder, AppStartup2.GetBackupFolder());
         }
     }
 
@@ -75,7 +75,7 @@ public class BackupRestoreTests
     public void CancelledPickerMakesNoBackup()
     {
         string folder = NewFolder();
-        AppStartup2.SetSerialNumber(Path.Combine(folder, "gone"));
+        AppStartup2.SetBackupFolder(Path.Combine(folder, "gone"));
         using (Dialogs dialogs = new Dialogs(DialogResult.Yes))
         {
             dialogs.Pick(null);
@@ -89,7 +89,7 @@ public class BackupRestoreTests
     public void RestoreCopiesTheDatabaseEmptiesTheBackupsAndRecordsIt()
     {
         string folder = NewFolder();
-        AppStartup2.SetSerialNumber(folder);
+        AppStartup2.SetBackupFolder(folder);
         string zip;
         using (Dialogs dialogs = new Dialogs())
         {

@@ -32,7 +32,7 @@ public class ControlPanelTests
             again.Show();
             Assert.Equal(folder, Ui.Get<TextBox>(again, "txtFolderPath").Text);
             Assert.Equal("it's", Ui.Get<TextBox>(again, "txtBackupPassword").Text);
-            Assert.Equal(folder, AppShell.AppStartup2.GetSerialNumber());
+            Assert.Equal(folder, AppShell.AppStartup2.GetBackupFolder());
             again.Close();
         }
     }

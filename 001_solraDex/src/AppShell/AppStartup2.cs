@@ -35,7 +35,7 @@ namespace AppShell
         private static string _licenseExpiry;
         private static bool _trialMode;
         private static bool _isRegistered;
-        private static string _serialNumber;
+        private static string _backupFolder;
         private static string _currency;
         private static string _supportContact;
         public static string ProductKey;
@@ -80,13 +80,13 @@ namespace AppShell
         {
             _isRegistered = value;
         }
-        public static string GetSerialNumber()
+        public static string GetBackupFolder()
         {
-            return _serialNumber;
+            return _backupFolder;
         }
-        public static void SetSerialNumber(string value)
+        public static void SetBackupFolder(string value)
         {
-            _serialNumber = value;
+            _backupFolder = value;
         }
         public static string Currency
         {
@@ -573,21 +573,21 @@ namespace AppShell
             }
         }
         /// <summary>
-        /// Reads a single value from the local database and stores it as the serial number. A
-        /// DBNull result becomes an empty string. On failure, a message is shown and the serial
-        /// number is left unchanged.
+        /// Reads a single value from the local database and stores it as the backup folder. A
+        /// DBNull result becomes an empty string. On failure, a message is shown and the backup
+        /// folder is left unchanged.
         /// </summary>
-        public static void LoadSerialNumber()
+        public static void LoadBackupFolder()
         {
             try
             {
                 // The query text is built from string-table pieces ending in the number 3. It
                 // differs from the currency query only in its middle piece and its final number.
-                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1370) + "3"));
+                string value = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1370) + "3"));
                 // Conversions.ToString already turns DBNull into an empty string, so when this
-                // check runs, A_ is always a string.
-                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
-                SetSerialNumber(text);
+                // check runs, value is always a string.
+                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(value), "", value));
+                SetBackupFolder(text);
             }
             catch (Exception ex)
             {
@@ -597,15 +597,15 @@ namespace AppShell
             }
         }
         /// <summary>
-        /// Works the same way as LoadSerialNumber, but uses a different middle piece and the number
+        /// Works the same way as LoadBackupFolder, but uses a different middle piece and the number
         /// 2, and stores the result in Currency.
         /// </summary>
         public static void LoadCurrency()
         {
             try
             {
-                string A_ = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1454) + "2"));
-                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(A_), "", A_));
+                string value = Conversions.ToString(clsDataStore.Access.GetSingleValue(StringTable.StringTable.e6FBeOXFMA(1332) + ClsFieldParser.FieldIsNull(StringTable.StringTable.e6FBeOXFMA(1350), "") + StringTable.StringTable.e6FBeOXFMA(1454) + "2"));
+                string text = Conversions.ToString(Interaction.IIf(Information.IsDBNull(value), "", value));
                 AppStartup2.Currency = text;
             }
             catch (Exception ex)

@@ -11,7 +11,7 @@ namespace Boxes
     /// </summary>
     internal class BoxCollectionView
     {
-        private CuboidPacker _optimization;
+        private CuboidPacker _packer;
 
         /// <summary>
         /// Loads the packer's boxes and makes the box view over them and the view grouped by
@@ -19,20 +19,20 @@ namespace Boxes
         /// </summary>
         public BoxCollectionView()
         {
-            _optimization = new CuboidPacker();
-            _optimization.LoadCuboidsFromFile("");
-            SetBoxView(new System.Windows.Data.ListCollectionView(_optimization.GetAllCuboids()));
-            GroupedBoxes = new System.Windows.Data.ListCollectionView(_optimization.GetAllCuboids());
+            _packer = new CuboidPacker();
+            _packer.LoadCuboidsFromFile("");
+            SetBoxView(new System.Windows.Data.ListCollectionView(_packer.GetAllCuboids()));
+            GroupedBoxes = new System.Windows.Data.ListCollectionView(_packer.GetAllCuboids());
             GroupedBoxes.GroupDescriptions.Add(new System.Windows.Data.PropertyGroupDescription("GroupDesc"));
         }
-        System.ComponentModel.ICollectionView _OptimizeProducts;
+        System.ComponentModel.ICollectionView _boxView;
         public System.ComponentModel.ICollectionView GetBoxView()
         {
-            return _OptimizeProducts;
+            return _boxView;
         }
         public void SetBoxView(System.ComponentModel.ICollectionView value)
         {
-            _OptimizeProducts = value;
+            _boxView = value;
         }
         System.ComponentModel.ICollectionView _GroupedBoxes;
         public System.ComponentModel.ICollectionView GroupedBoxes
@@ -54,9 +54,9 @@ namespace Boxes
         /// </summary>
         public void ClearAllBoxes()
         {
-            _optimization.GetAllCuboids().Clear();
-            _optimization.LoadCuboidsFromFile("");
-            System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+            _packer.GetAllCuboids().Clear();
+            _packer.LoadCuboidsFromFile("");
+            System.Windows.Data.CollectionViewSource.GetDefaultView(_packer.GetAllCuboids()).Refresh();
             GetBoxView().Refresh();
             GroupedBoxes.Refresh();
         }
@@ -66,13 +66,13 @@ namespace Boxes
         /// the cuboid's equality check. The views are refreshed only when a box was actually
         /// removed, and the result tells the caller whether it was found.
         /// </summary>
-        public bool TryRemoveBox(Cuboid B)
+        public bool TryRemoveBox(Cuboid box)
         {
             Cuboid.comparisonMode = 0;
-            bool success = _optimization.GetAllCuboids().Remove(B);
+            bool success = _packer.GetAllCuboids().Remove(box);
             if (success)
             {
-                System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+                System.Windows.Data.CollectionViewSource.GetDefaultView(_packer.GetAllCuboids()).Refresh();
                 GetBoxView().Refresh();
                 GroupedBoxes.Refresh();
             }
@@ -82,10 +82,10 @@ namespace Boxes
         /// Unlike TryRemoveBox, this leaves the comparison mode as it is and always refreshes the
         /// views, even when the box was not in the list.
         /// </summary>
-        public void RemoveBox(Cuboid B)
+        public void RemoveBox(Cuboid box)
         {
-            _optimization.GetAllCuboids().Remove(B);
-            System.Windows.Data.CollectionViewSource.GetDefaultView(_optimization.GetAllCuboids()).Refresh();
+            _packer.GetAllCuboids().Remove(box);
+            System.Windows.Data.CollectionViewSource.GetDefaultView(_packer.GetAllCuboids()).Refresh();
             GetBoxView().Refresh();
             GroupedBoxes.Refresh();
         }
@@ -95,7 +95,7 @@ namespace Boxes
         /// </summary>
         public List<Cuboid> FindBoxesByDepth(int MultiDepthBoxNo)
         {
-            return _optimization.GetAllCuboids().FindAll(x => x.MultiDepthBox == MultiDepthBoxNo);
+            return _packer.GetAllCuboids().FindAll(x => x.MultiDepthBox == MultiDepthBoxNo);
         }
 
 

@@ -19,7 +19,7 @@ namespace solraDex
     /// </summary>
     public partial class boxeswindow : MetroWindow
     {
-        private BoxCollectionView BT3dBoxes;
+        private BoxCollectionView boxView;
         public boxeswindow()
         {
             InitializeComponent();
@@ -40,11 +40,11 @@ namespace solraDex
             else
                 BtnRedo.IsEnabled = false;
 
-            BoxesGrid.SelectionChanged += lb_SelectionChanged;
+            BoxesGrid.SelectionChanged += BoxesGrid_SelectionChanged;
 
-            BT3dBoxes = new BoxCollectionView();
-            this.DataContext = BT3dBoxes;
-            BoxesGrid.ItemsSource = BT3dBoxes.GetBoxView();
+            boxView = new BoxCollectionView();
+            this.DataContext = boxView;
+            BoxesGrid.ItemsSource = boxView.GetBoxView();
         }
 
         #region Helper Methods
@@ -53,7 +53,7 @@ namespace solraDex
         /// the replaced boxes.txt as boxes-next.txt, so boxes-previous.txt is gone afterwards. That
         /// is why Undo is disabled and Redo enabled here.
         /// </summary>
-        private void RedoCutsFromFile()
+        private void UndoCutsFromFile()
         {
             File.Replace("boxes-previous.txt", "boxes.txt", "boxes-next.txt");
             BtnUndo.IsEnabled = false;
@@ -63,13 +63,13 @@ namespace solraDex
         /// The Redo click runs this. It is the mirror of the step above: boxes-next.txt becomes
         /// boxes.txt, and the replaced list is kept as boxes-previous.txt.
         /// </summary>
-        private void UndoCutsFromFile()
+        private void RedoCutsFromFile()
         {
             File.Replace("boxes-next.txt", "boxes.txt", "boxes-previous.txt");
             BtnUndo.IsEnabled = true;
             BtnRedo.IsEnabled = false;
         }
-        private void CopyOrginalBoxesIntoASeperateFile()
+        private void RestoreOriginalBoxes()
         {
             File.Copy("boxesOrg.txt", "boxes.txt", true);
         }
@@ -98,7 +98,7 @@ namespace solraDex
             {
                 // The box is removed from the collection first, because WriteToFile rebuilds the
                 // file from what the grid still shows.
-                if (BT3dBoxes.TryRemoveBox(c))
+                if (boxView.TryRemoveBox(c))
                 {
                     // The backup must be taken before WriteToFile overwrites boxes.txt, and only
                     // when no backup exists, so the oldest state is kept.
@@ -117,7 +117,7 @@ namespace solraDex
                     else
                         System.Windows.MessageBox.Show("Successfully Deleted entire Group!!!");
 
-                    BT3dBoxes.ClearAllBoxes();
+                    boxView.ClearAllBoxes();
                 }
             }
         }
@@ -220,7 +220,7 @@ namespace solraDex
                 bf.Flush();
                 bf.Close();
                 System.Windows.MessageBox.Show("Saved Successfully!!!");
-                BT3dBoxes.ClearAllBoxes();
+                boxView.ClearAllBoxes();
             }
             else
             {
@@ -301,7 +301,7 @@ namespace solraDex
                 bf.Close();
 
                 System.Windows.MessageBox.Show("Saved Successfully!!!");
-                BT3dBoxes.ClearAllBoxes();
+                boxView.ClearAllBoxes();
             }
         }
 
@@ -360,49 +360,49 @@ namespace solraDex
 
 
 
-        private void AddCuboidData(MeshGeometry3D m, Cuboid l, float x = 0, float y = 0, float z = 0)
+        private void AddCuboidData(MeshGeometry3D m, Cuboid box, float x = 0, float y = 0, float z = 0)
         {
             Point3DCollection p3dc = new Point3DCollection();
 
             // Indices 0 to 7 are the eight corners in the order listed. The triangle list below
             // relies on this numbering.
             p3dc.Add(new Point3D(0 + x, 0 + y, 0 + z));//back bottom left corner
-            p3dc.Add(new Point3D(l.XLength + x, 0 + y, 0 + z));//back bottom right corner
-            p3dc.Add(new Point3D(0 + x, l.YHeight + y, 0 + z));//back upper left corner
-            p3dc.Add(new Point3D(l.XLength + x, l.YHeight + y, 0 + z));//back upper right corner
+            p3dc.Add(new Point3D(box.XLength + x, 0 + y, 0 + z));//back bottom right corner
+            p3dc.Add(new Point3D(0 + x, box.YHeight + y, 0 + z));//back upper left corner
+            p3dc.Add(new Point3D(box.XLength + x, box.YHeight + y, 0 + z));//back upper right corner
 
-            p3dc.Add(new Point3D(0 + x, 0 + y, l.ZDepth + z));//front bottom left corner
-            p3dc.Add(new Point3D(l.XLength + x, 0 + y, l.ZDepth + z));//front bottom right corner
-            p3dc.Add(new Point3D(0 + x, l.YHeight + y, l.ZDepth + z));//front upper left corner
-            p3dc.Add(new Point3D(l.XLength + x, l.YHeight + y, l.ZDepth + z));//front upper right corner
+            p3dc.Add(new Point3D(0 + x, 0 + y, box.ZDepth + z));//front bottom left corner
+            p3dc.Add(new Point3D(box.XLength + x, 0 + y, box.ZDepth + z));//front bottom right corner
+            p3dc.Add(new Point3D(0 + x, box.YHeight + y, box.ZDepth + z));//front upper left corner
+            p3dc.Add(new Point3D(box.XLength + x, box.YHeight + y, box.ZDepth + z));//front upper right corner
 
             // Half of ZDepth plus the z offset sets the size of the extra top points, which are
             // pushed out at 30 degrees. With ZDepth 10 and z 0, midPoint is 5, each point rises 5
             // * sin 30 = 2.5 above the top and reaches out 5 * cos 30 ≈ 4.33.
-            float midPoint = (l.ZDepth + z) / 2;
+            float midPoint = (box.ZDepth + z) / 2;
             p3dc.Add(
-                new Point3D(0 + x, l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), z - midPoint * Math.Cos(ConvertToRadians(30)))
+                new Point3D(0 + x, box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), z - midPoint * Math.Cos(ConvertToRadians(30)))
                 );
             p3dc.Add(
-                new Point3D(l.XLength + x, l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), z - midPoint * Math.Cos(ConvertToRadians(30)))
+                new Point3D(box.XLength + x, box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), z - midPoint * Math.Cos(ConvertToRadians(30)))
                 );
             p3dc.Add(
-                new Point3D(0 + x, l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), l.ZDepth + z + midPoint * Math.Cos(ConvertToRadians(30)))
+                new Point3D(0 + x, box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), box.ZDepth + z + midPoint * Math.Cos(ConvertToRadians(30)))
                 );
             p3dc.Add(
-                new Point3D(l.XLength + x, l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), l.ZDepth + z + midPoint * Math.Cos(ConvertToRadians(30)))
+                new Point3D(box.XLength + x, box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), box.ZDepth + z + midPoint * Math.Cos(ConvertToRadians(30)))
                 );
             p3dc.Add(
-                new Point3D(x - midPoint * Math.Cos(ConvertToRadians(30)), l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), 0 + z)
+                new Point3D(x - midPoint * Math.Cos(ConvertToRadians(30)), box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), 0 + z)
                 );
             p3dc.Add(
-                new Point3D(x - midPoint * Math.Cos(ConvertToRadians(30)), l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), l.ZDepth + z)
+                new Point3D(x - midPoint * Math.Cos(ConvertToRadians(30)), box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), box.ZDepth + z)
                 );
             p3dc.Add(
-                new Point3D(l.XLength + x + midPoint * Math.Cos(ConvertToRadians(30)), l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), 0 + z)
+                new Point3D(box.XLength + x + midPoint * Math.Cos(ConvertToRadians(30)), box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), 0 + z)
                 );
             p3dc.Add(
-                new Point3D(l.XLength + x + midPoint * Math.Cos(ConvertToRadians(30)), l.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), l.ZDepth + z)
+                new Point3D(box.XLength + x + midPoint * Math.Cos(ConvertToRadians(30)), box.YHeight + y + midPoint * Math.Sin(ConvertToRadians(30)), box.ZDepth + z)
                 );
 
 
@@ -453,21 +453,21 @@ namespace solraDex
         /// </summary>
         private void DisplayMeasurements(float length, float height, float width)
         {
-            GeometryModel3D l = MeshExtensions.CreateTextLabel3D(length.ToString(), System.Windows.Media.Brushes.Black, true, 0.3,
+            GeometryModel3D lengthLabel = MeshExtensions.CreateTextLabel3D(length.ToString(), System.Windows.Media.Brushes.Black, true, 0.3,
                                 new System.Windows.Media.Media3D.Point3D(length / 2, 0, width + 5),
                                 new System.Windows.Media.Media3D.Vector3D(5, 0, 0), new System.Windows.Media.Media3D.Vector3D(0, 0, 10));
-            ModelGroup.Children.Add(l);
-            GeometryModel3D g = MeshExtensions.CreateTextLabel3D(width.ToString(), System.Windows.Media.Brushes.Black, true, 0.3,
+            ModelGroup.Children.Add(lengthLabel);
+            GeometryModel3D widthLabel = MeshExtensions.CreateTextLabel3D(width.ToString(), System.Windows.Media.Brushes.Black, true, 0.3,
                                 new System.Windows.Media.Media3D.Point3D(length + 5, 0, width / 2),
                                 new System.Windows.Media.Media3D.Vector3D(5, 0, 0),
                                 new System.Windows.Media.Media3D.Vector3D(0, 0, 10));
-            ModelGroup.Children.Add(g);
-            GeometryModel3D l5d = MeshExtensions.CreateTextLabel3D(height.ToString(), Brushes.Black, true, 0.3,
+            ModelGroup.Children.Add(widthLabel);
+            GeometryModel3D heightLabel = MeshExtensions.CreateTextLabel3D(height.ToString(), Brushes.Black, true, 0.3,
                                 new Point3D(0, height / 2, width + 5),
                                 new Vector3D(0, 5, 0),
                                 new Vector3D(0, 0, 10));
 
-            ModelGroup.Children.Add(l5d);
+            ModelGroup.Children.Add(heightLabel);
         }
 
         /// <summary>
@@ -479,7 +479,7 @@ namespace solraDex
         }
 
 
-        private void lb_SelectionChanged(object sender, EventArgs e)
+        private void BoxesGrid_SelectionChanged(object sender, EventArgs e)
         {
             if (((SelectionChangedEventArgs)e).AddedItems.Count > 0)
             {
@@ -501,19 +501,19 @@ namespace solraDex
                     ScaleMeasurements(c);
                     AddCuboidData(mesh, c, 0, 0, 0);
                     DisplayMeasurements(c.XLength, c.YHeight, c.ZDepth);
-                    PopulateRighPanel(c, null);
+                    PopulateRightPanel(c, null);
                     return;
                 }
                 else
                 {
-                    List<Cuboid> childboxes = BT3dBoxes.FindBoxesByDepth(n);
+                    List<Cuboid> childboxes = boxView.FindBoxesByDepth(n);
                     // A stepped box is previewed by drawing only its tallest step, and all of its
                     // heights go to the side panel.
                     c = FindTallestBox(childboxes);
                     ScaleMeasurements(c);
                     AddCuboidData(mesh, c, 0, 0, 0);
                     DisplayMeasurements(c.XLength, c.YHeight, c.ZDepth);
-                    PopulateRighPanel(c, childboxes);
+                    PopulateRightPanel(c, childboxes);
                 }
             }
         }
@@ -537,20 +537,20 @@ namespace solraDex
             return c;
         }
 
-        private void ScaleMeasurements(Cuboid l)
+        private void ScaleMeasurements(Cuboid box)
         {
             // The scale is chosen from the sum of length, height and depth: under 20 gives 0.15,
             // under 50 gives 0.1, over 80 gives 0.05, and 50 to 80 gives 0.07. For example, 30 +
             // 20 + 15 = 65 gives 0.07.
-            if ((l.XLength + l.YHeight + l.ZDepth) < 20)
+            if ((box.XLength + box.YHeight + box.ZDepth) < 20)
             {
                 ScaleTransform.ScaleX = ScaleTransform.ScaleY = ScaleTransform.ScaleZ = 0.15;
             }
-            else if ((l.XLength + l.YHeight + l.ZDepth) < 50)
+            else if ((box.XLength + box.YHeight + box.ZDepth) < 50)
             {
                 ScaleTransform.ScaleX = ScaleTransform.ScaleY = ScaleTransform.ScaleZ = 0.1;
             }
-            else if ((l.XLength + l.YHeight + l.ZDepth) > 80)
+            else if ((box.XLength + box.YHeight + box.ZDepth) > 80)
             {
                 ScaleTransform.ScaleX = ScaleTransform.ScaleY = ScaleTransform.ScaleZ = 0.05;
             }
@@ -561,11 +561,11 @@ namespace solraDex
 
             // Tall boxes are shifted down and very short ones up so the model stays in the camera
             // view.
-            if (l.YHeight > 30)
+            if (box.YHeight > 30)
             {
                 TranslateTransform.OffsetY = -1.6;
             }
-            else if (l.YHeight < 6)
+            else if (box.YHeight < 6)
             {
                 TranslateTransform.OffsetY = 0.7;
             }
@@ -573,7 +573,7 @@ namespace solraDex
                 TranslateTransform.OffsetY = 0;
 
             // Long flat boxes are shifted left; any other box is drawn at no horizontal offset.
-            if (l.XLength > 60 && l.YHeight < 20)
+            if (box.XLength > 60 && box.YHeight < 20)
             {
                 TranslateTransform.OffsetX = -1;
             }
@@ -581,22 +581,22 @@ namespace solraDex
                 TranslateTransform.OffsetX = 0;
         }
 
-        private void PopulateRighPanel(Cuboid l, List<Cuboid> childboxes = null)
+        private void PopulateRightPanel(Cuboid box, List<Cuboid> childboxes = null)
         {
-            // Passing false keeps the model that lb_SelectionChanged has just built.
+            // Passing false keeps the model that BoxesGrid_SelectionChanged has just built.
             ClearRightPanel(false);
 
             if (childboxes == null)
             {
-                TxtLength.Text = l.XLength.ToString();
-                TxtWidth.Text = l.ZDepth.ToString();
+                TxtLength.Text = box.XLength.ToString();
+                TxtWidth.Text = box.ZDepth.ToString();
                 MultiDepthCheckBox.IsChecked = false;
-                TxtHeight.Text = l.YHeight.ToString();
+                TxtHeight.Text = box.YHeight.ToString();
                 return;
             }
 
-            TxtLength.Text = l.XLength.ToString();
-            TxtWidth.Text = l.ZDepth.ToString();
+            TxtLength.Text = box.XLength.ToString();
+            TxtWidth.Text = box.ZDepth.ToString();
             MultiDepthCheckBox.IsChecked = true;
 
             int ct = childboxes.Count;
@@ -620,22 +620,22 @@ namespace solraDex
         /// <summary>
         /// Overwrites boxes.txt with boxesOrg.txt. The undo and redo files are left as they are.
         /// </summary>
-        private void BtnSaveData_Click(object sender, MouseButtonEventArgs e)
+        private void BtnRestoreOriginal_Click(object sender, MouseButtonEventArgs e)
         {
-            CopyOrginalBoxesIntoASeperateFile();
-            BT3dBoxes.ClearAllBoxes();
+            RestoreOriginalBoxes();
+            boxView.ClearAllBoxes();
         }
 
         private void BtnRedo_Click(object sender, MouseButtonEventArgs e)
         {
-            UndoCutsFromFile();
-            BT3dBoxes.ClearAllBoxes();
+            RedoCutsFromFile();
+            boxView.ClearAllBoxes();
         }
 
         private void BtnUndo_Click(object sender, MouseButtonEventArgs e)
         {
-            RedoCutsFromFile();
-            BT3dBoxes.ClearAllBoxes();
+            UndoCutsFromFile();
+            boxView.ClearAllBoxes();
         }
         #endregion        
     }

@@ -34,7 +34,7 @@ namespace solraDex
             this.BackUpToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.BackupMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.RegisterMenuItem = new System.Windows.Forms.ToolStripMenuItem();
-            this.RestoreDatabasePanel = new System.Windows.Forms.ToolStripMenuItem();
+            this.BackupDatabaseMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.RestoreMenuItem = new System.Windows.Forms.ToolStripMenuItem();
             this.HlpMnu = new System.Windows.Forms.ToolStripMenuItem();
             this.AboutParentMnuItem = new System.Windows.Forms.ToolStripMenuItem();
@@ -124,7 +124,7 @@ namespace solraDex
             // 
             this.BackUpToolStripMenuItem.BackColor = System.Drawing.Color.Black;
             this.BackUpToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
-            this.RestoreDatabasePanel,
+            this.BackupDatabaseMenuItem,
             this.RestoreMenuItem});
             this.BackUpToolStripMenuItem.ForeColor = System.Drawing.Color.Black;
             this.BackUpToolStripMenuItem.Name = "BackUpToolStripMenuItem";
@@ -134,21 +134,21 @@ namespace solraDex
             this.BackUpToolStripMenuItem.MouseEnter += new System.EventHandler(this.BackUpToolStripMenuItem_MouseEnter);
             this.BackUpToolStripMenuItem.MouseLeave += new System.EventHandler(this.BackUpToolStripMenuItem_MouseLeave);
             // 
-            // RestoreDatabasePanel
+            // BackupDatabaseMenuItem
             // 
-            this.RestoreDatabasePanel.Name = "RestoreDatabasePanel";
-            this.RestoreDatabasePanel.Size = new System.Drawing.Size(118, 22);
-            this.RestoreDatabasePanel.Text = "Backup";
-            this.RestoreDatabasePanel.Click += new System.EventHandler(this.RestoreDatabasePanel_Click);
-            this.RestoreDatabasePanel.MouseEnter += new System.EventHandler(this.RestoreDatabasePanel_MouseEnter);
-            this.RestoreDatabasePanel.MouseLeave += new System.EventHandler(this.RestoreDatabasePanel_MouseLeave);
+            this.BackupDatabaseMenuItem.Name = "BackupDatabaseMenuItem";
+            this.BackupDatabaseMenuItem.Size = new System.Drawing.Size(118, 22);
+            this.BackupDatabaseMenuItem.Text = "Backup";
+            this.BackupDatabaseMenuItem.Click += new System.EventHandler(this.BackupDatabaseMenuItem_Click);
+            this.BackupDatabaseMenuItem.MouseEnter += new System.EventHandler(this.BackupDatabaseMenuItem_MouseEnter);
+            this.BackupDatabaseMenuItem.MouseLeave += new System.EventHandler(this.BackupDatabaseMenuItem_MouseLeave);
             // 
             // RestoreMenuItem
             // 
             this.RestoreMenuItem.Name = "RestoreMenuItem";
             this.RestoreMenuItem.Size = new System.Drawing.Size(118, 22);
             this.RestoreMenuItem.Text = "Restore";
-            this.RestoreMenuItem.Click += new System.EventHandler(this.RestoreMenuItem_Click_1);
+            this.RestoreMenuItem.Click += new System.EventHandler(this.RestoreMenuItem_Click);
             this.RestoreMenuItem.MouseEnter += new System.EventHandler(this.RestoreMenuItem_MouseEnter);
             this.RestoreMenuItem.MouseLeave += new System.EventHandler(this.RestoreMenuItem_MouseLeave);
             // 
@@ -190,7 +190,7 @@ namespace solraDex
             this.UserLicenceDetailsToolStripMenuItem.Size = new System.Drawing.Size(125, 22);
             this.UserLicenceDetailsToolStripMenuItem.Text = "Support";
             this.UserLicenceDetailsToolStripMenuItem.Click += new System.EventHandler(this.UserLicenceDetailsToolStripMenuItem_Click);
-            this.UserLicenceDetailsToolStripMenuItem.MouseEnter += new System.EventHandler(this.RestoreDatabasePanel_MouseEnter);
+            this.UserLicenceDetailsToolStripMenuItem.MouseEnter += new System.EventHandler(this.BackupDatabaseMenuItem_MouseEnter);
             this.UserLicenceDetailsToolStripMenuItem.MouseLeave += new System.EventHandler(this.UserLicenceDetailsToolStripMenuItem_MouseLeave);
             // 
             // mnuReports
@@ -303,7 +303,7 @@ namespace solraDex
         internal System.Windows.Forms.ToolStripMenuItem UserLicenceDetailsToolStripMenuItem;
         internal System.Windows.Forms.Timer Timer1;
         internal System.Windows.Forms.ToolStripMenuItem BackUpToolStripMenuItem;
-        internal System.Windows.Forms.ToolStripMenuItem RestoreDatabasePanel;
+        internal System.Windows.Forms.ToolStripMenuItem BackupDatabaseMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem RestoreMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem BackupMenuItem;
         internal System.Windows.Forms.ToolStripMenuItem RegisterMenuItem;

@@ -91,14 +91,14 @@ namespace solraDex
             RegisterMenuItem.ForeColor = System.Drawing.Color.Black;
         }
 
-        private void RestoreDatabasePanel_MouseEnter(object sender, System.EventArgs e)
+        private void BackupDatabaseMenuItem_MouseEnter(object sender, System.EventArgs e)
         {
-            RestoreDatabasePanel.ForeColor = System.Drawing.Color.Black;
+            BackupDatabaseMenuItem.ForeColor = System.Drawing.Color.Black;
         }
 
-        private void RestoreDatabasePanel_MouseLeave(object sender, System.EventArgs e)
+        private void BackupDatabaseMenuItem_MouseLeave(object sender, System.EventArgs e)
         {
-            RestoreDatabasePanel.ForeColor = System.Drawing.Color.Black;
+            BackupDatabaseMenuItem.ForeColor = System.Drawing.Color.Black;
         }
 
         private void RestoreMenuItem_MouseEnter(object sender, System.EventArgs e)
@@ -316,7 +316,7 @@ namespace solraDex
                 OpenFileDialog FileBrowserPath = new OpenFileDialog();
                 FileBrowserPath.RestoreDirectory = true;
                 FileBrowserPath.InitialDirectory =
-                    AppStartup2.GetSerialNumber();
+                    AppStartup2.GetBackupFolder();
                 FileBrowserPath.Filter = "zip (*.zip)|*.zip|All files (*.*)|*.*";
                 FileBrowserPath.ShowDialog();
 
@@ -360,7 +360,7 @@ namespace solraDex
             string BackupPath;
             try
             {
-                BackupPath = AppStartup2.GetSerialNumber();
+                BackupPath = AppStartup2.GetBackupFolder();
                 if (Directory.Exists(BackupPath))
                 {
                     BackupDatabase(BackupPath);
@@ -388,7 +388,7 @@ namespace solraDex
                     // does not break the SQL string literal.
                     clsDataStore.Access.UpdateStatement("Update Filelocation set Val = '" + BackupPath.Replace("'", "''")
                      + "' where ID = 3");
-                    AppStartup2.SetSerialNumber(BackupPath);
+                    AppStartup2.SetBackupFolder(BackupPath);
                     BackupDatabase(BackupPath);
                 }
 
@@ -630,7 +630,7 @@ namespace solraDex
             }
         }
 
-        private void RestoreDatabasePanel_Click(object sender, EventArgs e)
+        private void BackupDatabaseMenuItem_Click(object sender, EventArgs e)
         {
             try
             {
@@ -674,7 +674,7 @@ namespace solraDex
             }
         }
 
-        private void RestoreMenuItem_Click_1(object sender, EventArgs e)
+        private void RestoreMenuItem_Click(object sender, EventArgs e)
         {
             try
             {

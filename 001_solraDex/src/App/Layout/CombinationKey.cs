@@ -5,27 +5,27 @@ namespace App.Layout
 {
     class CombinationKey : IEquatable<CombinationKey>, IComparable<CombinationKey>
     {
-        int box;
+        int index;
         float padding;
         float marginx;
         float marginy;
         float marginz;
         string note = "";
         float overlap;
-        int bindno;
-        public int GetIndex() { return box; }
-        public void SetIndex(int value) { box = value; }
+        int order;
+        public int GetIndex() { return index; }
+        public void SetIndex(int value) { index = value; }
         public float Padding { get => padding; set => padding = value; }
         public float MarginX { get => marginx; set => marginx = value; }
         public float MarginY { get => marginy; set => marginy = value; }
         public float MarginZ { get => marginz; set => marginz = value; }
         public float OverLap { get => overlap; set => overlap = value; }
-        public int GetOrder() { return bindno; }
-        public void SetOrder(int value) { bindno = value; }
+        public int GetOrder() { return order; }
+        public void SetOrder(int value) { order = value; }
 
         public CombinationKey(int boxIndex, float pad, float mx, float my, float mz, float overlapValue)
         {
-            box = boxIndex;
+            index = boxIndex;
             padding = pad;
             marginx = mx;
             marginy = my;
@@ -40,12 +40,12 @@ namespace App.Layout
         /// </summary>
         public CombinationKey(int order = 0, float overlapValue = 0, string noteText = "")
         {
-            box = Cuboid.comparisonMode;
+            index = Cuboid.comparisonMode;
             marginx = Cuboid.xTolerance;
             marginy = Cuboid.yTolerance;
             marginz = Cuboid.zTolerance;
             overlap = overlapValue;
-            bindno = order; note = noteText;
+            this.order = order; note = noteText;
         }
 
         public override bool Equals(object otherInstance)
@@ -61,19 +61,19 @@ namespace App.Layout
             }
             else
             {
-                // Identity is box, order and note only, so keys differing just in padding, margins
+                // Identity is index, order and note only, so keys differing just in padding, margins
                 // or overlap count as equal.
-                return ((this.box == otherInstance.box) && (this.bindno == otherInstance.bindno) && (this.note== otherInstance.note));
+                return ((this.index == otherInstance.index) && (this.order == otherInstance.order) && (this.note== otherInstance.note));
             }
         }
         // Provide a method for hashing.
         public override int GetHashCode()
         {
-            // Must use the same three fields as Equals. With box 1 and order 2 this gives 9018 *
+            // Must use the same three fields as Equals. With index 1 and order 2 this gives 9018 *
             // 23 = 207414 plus the note's hash. Overflow wraps in an unchecked context.
             int hash = 17;
-            hash = hash * 23 + this.box.GetHashCode();
-            hash =      hash * 23 + this.bindno.GetHashCode();
+            hash = hash * 23 + this.index.GetHashCode();
+            hash = hash * 23 + this.order.GetHashCode();
             hash = hash * 23 + this.note.GetHashCode();
             return hash;
 
@@ -83,7 +83,7 @@ namespace App.Layout
         {
             // Sorts by order alone, so a zero result need not mean Equals is true. A null argument
             // throws.
-            return this.bindno.CompareTo(other.bindno);
+            return this.order.CompareTo(other.order);
         }
     }
 

@@ -16,7 +16,7 @@ namespace App.Paths2
             // The settings file always sits beside the executable.
             return BaseDirectory + @"\isimfile.xml";
         }
-        public static string GetMessage()
+        public static string GetLatestVersionUrl()
         {
             return @"http://lorsarix.com/latestversion.html";
         }
