@@ -155,32 +155,32 @@ public class ClsConditionBuilder
 			mFilterDataTable = new DataTable();
 
 			mFilterDataTable.Columns.Add().ColumnName = "SerialID";
-			mFilterDataTable.Columns[("SerialID")].DataType = typeof(int);
+			mFilterDataTable.Columns["SerialID"].DataType = typeof(int);
 			mFilterDataTable.PrimaryKey = new DataColumn[] { mFilterDataTable.Columns["SerialID"] };
-			mFilterDataTable.Columns[("SerialID")].AutoIncrement = true;
-			mFilterDataTable.Columns[("SerialID")].AutoIncrementSeed = 1;
+			mFilterDataTable.Columns["SerialID"].AutoIncrement = true;
+			mFilterDataTable.Columns["SerialID"].AutoIncrementSeed = 1;
 
 			mFilterDataTable.Columns.Add().ColumnName = "FieldName";
-			mFilterDataTable.Columns[("FieldName")].DataType = typeof(string);
-			mFilterDataTable.Columns[("FieldName")].DefaultValue = "";
+			mFilterDataTable.Columns["FieldName"].DataType = typeof(string);
+			mFilterDataTable.Columns["FieldName"].DefaultValue = "";
 
 			mFilterDataTable.Columns.Add().ColumnName = "Comparator";
-			mFilterDataTable.Columns[("Comparator")].DataType = typeof(ComparisionOperator);
+			mFilterDataTable.Columns["Comparator"].DataType = typeof(ComparisionOperator);
 
 			mFilterDataTable.Columns.Add().ColumnName = "ConditionDatatype";
-			mFilterDataTable.Columns[("ConditionDatatype")].DataType = typeof(DataType);
+			mFilterDataTable.Columns["ConditionDatatype"].DataType = typeof(DataType);
 
 			mFilterDataTable.Columns.Add().ColumnName = "Condition1";
-			mFilterDataTable.Columns[("Condition1")].DataType = typeof(object);
-			mFilterDataTable.Columns[("Condition1")].DefaultValue = "";
+			mFilterDataTable.Columns["Condition1"].DataType = typeof(object);
+			mFilterDataTable.Columns["Condition1"].DefaultValue = "";
 
 			mFilterDataTable.Columns.Add().ColumnName = "Condition2";
-			mFilterDataTable.Columns[("Condition2")].DataType = typeof(object);
-			mFilterDataTable.Columns[("Condition2")].DefaultValue = "";
+			mFilterDataTable.Columns["Condition2"].DataType = typeof(object);
+			mFilterDataTable.Columns["Condition2"].DefaultValue = "";
 
 			mFilterDataTable.Columns.Add().ColumnName = "DateWithHash";
-			mFilterDataTable.Columns[("DateWithHash")].DataType = typeof(object);
-			mFilterDataTable.Columns[("DateWithHash")].DefaultValue = "";
+			mFilterDataTable.Columns["DateWithHash"].DataType = typeof(object);
+			mFilterDataTable.Columns["DateWithHash"].DefaultValue = "";
 		} catch (Exception ex) {
 			throw ex;
 		}

@@ -867,22 +867,22 @@ public class frmControlPanel : Form
 	{
 		try
 		{
-			bool blnErrorFlag;
+			bool blnSuccess;
 			string strMsg;
-			if (System.IO.Directory.Exists(txtFolderPath.Text) == true)
+			if (System.IO.Directory.Exists(txtFolderPath.Text))
 			{
 				CreateRootFolder(txtFolderPath.Text);
 				TestFolderWrite();
 				DeleteRootFolder(txtFolderPath.Text);
-				blnErrorFlag = true;
+				blnSuccess = true;
 				strMsg = "Folder Structure Has Been Created Successfully.<br>You Can Restart The App To See The Changes.";
 			}
 			else
 			{
-				blnErrorFlag = false;
+				blnSuccess = false;
 				strMsg = "No such Folder exists.<br>Please Set Parent Folder Settings, To Default Path After That Only Click On Default Button To Work.";
 			}
-			if (blnErrorFlag == true)
+			if (blnSuccess)
 			{
 				Interaction.MsgBox(strMsg, MsgBoxStyle.Information, "IRRPOS");
 			}
