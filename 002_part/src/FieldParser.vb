@@ -66,10 +66,8 @@ Public Class FieldParser
 
             If Me._dbtype = edbtype.Access Then
                 ' Concatenating a Boolean writes its text, True or False, into the expression.
-                TrueCond = CBool(CInt(TrueCond) = True)
                 strSql = "iif(isnull(" & Fieldname & ")," & TrueCond & "," & Fieldname & ")"
             ElseIf Me._dbtype = edbtype.Sql Then
-                TrueCond = CBool(CInt(TrueCond) = True)
                 strSql = "isnull(" & Fieldname & "," & TrueCond & ")"
             End If
             Return strSql
