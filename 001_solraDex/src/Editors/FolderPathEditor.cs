@@ -29,7 +29,7 @@ namespace Editors
         public override object EditValue(ITypeDescriptorContext context, IServiceProvider provider, object value)
         {
             string viewMode = SessionHolder.ViewMode;
-            if (Operators.CompareString(viewMode, "2D", false) == 0)
+            if (Operators.CompareString(viewMode, "2D", false) == 0 || Operators.CompareString(viewMode, "3D", false) == 0)
             {
                 using (FolderBrowserDialog folderDialog = new FolderBrowserDialog())
                 {
@@ -39,21 +39,6 @@ namespace Editors
                     }
                     folderDialog.ShowDialog();
                     // An empty path means the dialog was cancelled, so the old value is kept.
-                    if (Operators.CompareString(folderDialog.SelectedPath, "", false) != 0)
-                    {
-                        return folderDialog.SelectedPath;
-                    }
-                }
-            }
-            if (Operators.CompareString(viewMode, "3D", false) == 0)
-            {
-                using (FolderBrowserDialog folderDialog = new FolderBrowserDialog())
-                {
-                    if (value != null)
-                    {
-                        folderDialog.SelectedPath = value.ToString();
-                    }
-                    folderDialog.ShowDialog();
                     if (Operators.CompareString(folderDialog.SelectedPath, "", false) != 0)
                     {
                         return folderDialog.SelectedPath;
